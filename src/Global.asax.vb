@@ -1,0 +1,29 @@
+Imports System
+Imports System.Web
+Imports System.Web.Routing
+Imports System.Web.DynamicData
+
+Public Class Global_asax
+    Inherits System.Web.HttpApplication
+
+    Shared Sub RegisterRoutes(ByVal routes As RouteCollection)
+
+        ' DataModel 
+        Dim model As New System.Web.DynamicData.MetaModel()
+
+        ' Registra seu DbContext
+        ' se você possuir mais de um contexto
+        ' crie uma linha RegisterDataContext para cada um delas
+        model.RegisterContext(GetType(VOL.EvimailDataContext), New ContextConfiguration() With {.ScaffoldAllTables = True})
+
+        routes.Add(New DynamicDataRoute("{table}/{action}.aspx") With { _
+            .Constraints = New RouteValueDictionary(New With {.action = "List|Details|Edit|Insert|Relatorio|AlterarSenha"}), _
+            .Model = model})
+
+    End Sub
+
+    Private Sub Application_Start(ByVal sender As Object, ByVal e As EventArgs)
+        RegisterRoutes(RouteTable.Routes)
+    End Sub
+
+End Class

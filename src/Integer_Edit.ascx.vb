@@ -1,0 +1,36 @@
+Imports System.ComponentModel.DataAnnotations
+Imports System.Web.DynamicData
+
+Partial Public Class Integer_EditField
+    Inherits System.Web.DynamicData.FieldTemplateUserControl
+
+    Public Overrides ReadOnly Property DataControl() As System.Web.UI.Control
+        Get
+            Return TextBox1
+        End Get
+    End Property
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        TextBox1.ToolTip = Column.Description
+
+        SetUpValidator(RequiredFieldValidator1)
+        SetUpValidator(RegularExpressionValidator1)
+        SetUpValidator(RangeValidator1)
+        SetUpValidator(DynamicValidator1)
+
+        ' The table name is matched ignoring case, so this box is read-only on any spelling of
+        ' "pedidos".
+        If Table.Name.ToLower() = "pedidos" Then
+            TextBox1.Enabled = False
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' The text is handed over unparsed, so the column's conversion decides what is saved.
+    ''' </summary>
+    Protected Overrides Sub ExtractValues(ByVal dictionary As System.Collections.Specialized.IOrderedDictionary)
+        dictionary(Column.Name) = ConvertEditedValue(TextBox1.Text)
+    End Sub
+
+End Class

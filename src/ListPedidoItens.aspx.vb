@@ -1,0 +1,67 @@
+Imports System
+Imports System.Collections.Generic
+Imports System.Web
+Imports System.Web.Security
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Imports System.Web.UI.WebControls.WebControl
+Imports System.Web.DynamicData
+
+Partial Public Class ListPedidoItens
+    Inherits System.Web.UI.Page
+
+    Protected table As MetaTable
+
+    Protected Sub Page_Init(ByVal sender As Object, ByVal e As EventArgs)
+        ' True lets the selected row be taken from the URL.
+        DynamicDataManager1.RegisterControl(GridView1, True)
+    End Sub
+
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As EventArgs)
+        table = GridDataSource.GetTable()
+        Title = table.DisplayName
+
+        Dim s As String = ""
+        Dim e1 As String = ""
+
+        ' Checked on every request, postbacks included.
+        If table.IsReadOnly Then
+            Me.GridView1.Columns(0).Visible = False
+        End If
+
+        If Not Page.IsPostBack Then
+
+            Dim requestQueryString As New Collections.Specialized.NameValueCollection()
+            With Page.Request.QueryString
+                For Each key As String In .AllKeys
+                    ' Each query-string key must name a column of this table; that column's type
+                    ' code types the value.
+                    GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, .Item(key))
+                    s += key & "=" & .Item(key) & e1
+                    e1 = "&"
+                Next
+            End With
+            CarregarSessions()
+
+            Dim filters As List(Of MetaColumn) = DynamicFilterRepeater1.GetFilters()
+            If filters.Count = 0 Then
+                DynamicFilterRepeater1.Visible = False
+            Else
+                DynamicFilterRepeater1.Visible = True
+            End If
+
+        End If
+    End Sub
+
+    Protected Sub OnFilterSelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+        ' A new filter can yield fewer pages, so paging restarts at the first.
+        GridView1.PageIndex = 0
+    End Sub
+
+    Private Sub CarregarSessions()
+        ' Case-insensitive match; an absent CodPerguntaChave stores Nothing in the session.
+        If table.Name.ToLower = "resposta_perguntachaves" Then
+            Session("CodPerguntaChave") = Request("CodPerguntaChave")
+        End If
+    End Sub
+End Class

@@ -1,0 +1,4 @@
+Partial Class ListUsuarios
+    Inherits System.Web.UI.Page
+
+End Class
