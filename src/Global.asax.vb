@@ -3,6 +3,8 @@ Imports System.Web
 Imports System.Web.Routing
 Imports System.Web.DynamicData
 
+<Assembly: log4net.Config.XmlConfigurator()>
+
 Public Class Global_asax
     Inherits System.Web.HttpApplication
 

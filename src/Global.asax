@@ -1,0 +1,1 @@
+<%@ Application Language="C#" Inherits="Manutencao.Global_asax" %>
