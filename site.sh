@@ -78,6 +78,6 @@ case "${1:-}" in
   test)
     build tests/Tests.vbproj
     mono "$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe" \
-      "$root/tests/bin/Tests.dll" -noshadow ;;
+      "$root/tests/bin/Tests.dll" -noshadow -parallel none ;;
   *) echo "usage: $0 build|start|stop|reset-db|test" >&2; exit 2 ;;
 esac
