@@ -92,9 +92,10 @@ Partial Public Class Site
           And Not url.ToLower.Contains("aleatorios.aspx") _
           And Not url.ToLower.Contains("alterarsenha.aspx") Then
 
-            ' Detail, insert, edit and full-list pages map onto the list page of the same folder,
+            ' Detail, insert, edit, list-details and full-list pages map onto the list page of the same folder,
             ' e.g. /pedidos/edit.aspx becomes /pedidos/list.aspx, so one permission covers the
             ' whole area.
+            url = url.ToLower.Replace("listdetails.aspx", "list.aspx")
             url = url.ToLower.Replace("details.aspx", "list.aspx")
             url = url.ToLower.Replace("insert.aspx", "list.aspx")
             url = url.ToLower.Replace("edit.aspx", "list.aspx")
