@@ -44,7 +44,7 @@ Public Class SiteClient
         Dim form = FormFields()
         If campos IsNot Nothing Then
             For Each kv In campos
-                form(FieldName(kv.Key, form)) = kv.Value
+                form(FieldName(kv.Key, form.Keys)) = kv.Value
             Next
         End If
         If button IsNot Nothing Then
