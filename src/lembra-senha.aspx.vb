@@ -26,7 +26,7 @@ Partial Public Class lembra_senha
             objUsuario.CampoLogin = "EmailUsuario"
             objUsuario.CampoSenha = "Senha"
             objUsuario.Tabela = "UsuarioManutencao"
-            objUsuario.StringConexao = Configuration.ConfigurationManager.AppSettings("ConexaoBanco")
+            objUsuario.StringConexao = ConfigurationManager.AppSettings("ConexaoBanco")
 
             mensagemErro = ValidarEmail(txtLogin.Text)
 
@@ -61,7 +61,7 @@ Partial Public Class lembra_senha
         Dim objRegex As Regex = New Regex("\w+([-+.]\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*")
         Dim mensagem As String = ""
         Dim FlagEmailPreenchido As Boolean = False
-        Dim objUsuarioManutencao As VOL.VallevikContext.UsuarioManutencao = New VOL.VallevikContext.UsuarioManutencao
+        Dim objUsuarioManutencao As VOL.EvimailContext.UsuarioManutencao = New VOL.EvimailContext.UsuarioManutencao
         Dim objBllUsuarioManutencao As BLL.BllUsuarioManutencao = New BLL.BllUsuarioManutencao
 
         If email <> "" And email <> "Digite seu email" Then
@@ -189,7 +189,7 @@ Partial Public Class lembra_senha
 
     Private Function ObterEmailUsuario(ByVal Identificacao As String) As String
         Dim objBllUsuarioManutencao As BLL.BllUsuarioManutencao = New BLL.BllUsuarioManutencao
-        Dim objUsuarioManutencao As VOL.VallevikContext.UsuarioManutencao = New VOL.VallevikContext.UsuarioManutencao
+        Dim objUsuarioManutencao As VOL.EvimailContext.UsuarioManutencao = New VOL.EvimailContext.UsuarioManutencao
 
         Try
 

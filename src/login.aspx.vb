@@ -36,15 +36,15 @@ Partial Public Class login
         End If
     End Sub
     Private Sub EfetuarLogin()
-        Dim objUsuario As Usuario = New Usuario
+        Dim objUsuario As Marlin.Login.Usuario = New Marlin.Login.Usuario
         Dim objRetiraInjection As RemoveSqlInjection = New RemoveSqlInjection
         Dim objDESCrypt As DESCrypt = New DESCrypt
-        Dim objUsuarioManutencao As VOL.VallevikContext.UsuarioManutencao = New VOL.VallevikContext.UsuarioManutencao
+        Dim objUsuarioManutencao As VOL.EvimailContext.UsuarioManutencao = New VOL.EvimailContext.UsuarioManutencao
         Try
             objUsuario.CampoLogin = "EmailUsuario"
             objUsuario.CampoSenha = "Senha"
             objUsuario.Tabela = "UsuarioManutencao"
-            objUsuario.StringConexao = Configuration.ConfigurationManager.AppSettings("ConexaoBanco")
+            objUsuario.StringConexao = ConfigurationManager.AppSettings("ConexaoBanco")
 
             objUsuario.Login(objRetiraInjection.RetiraSQLInjection(txtUsuario.Text), objRetiraInjection.RetiraSQLInjection(txtSenha.Text))
 
@@ -74,9 +74,9 @@ Partial Public Class login
 
     End Sub
 
-    Private Function CarregarUsuario(ByVal Identificacao As String) As VOL.VallevikContext.UsuarioManutencao
+    Private Function CarregarUsuario(ByVal Identificacao As String) As VOL.EvimailContext.UsuarioManutencao
         Dim objUtil As util = New util
-        Dim objUsuarioManutencao As VOL.VallevikContext.UsuarioManutencao = New VOL.VallevikContext.UsuarioManutencao
+        Dim objUsuarioManutencao As VOL.EvimailContext.UsuarioManutencao = New VOL.EvimailContext.UsuarioManutencao
         objUsuarioManutencao = util.ObterDadosUsuarioLogado(Identificacao)
 
 

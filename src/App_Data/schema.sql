@@ -1,0 +1,124 @@
+-- Schema (SQLite) of the site's tables, named as the LINQ to SQL mapping (src/VOL) names them.
+CREATE TABLE UsuarioManutencao (
+    CodUsuarioManutencao INTEGER PRIMARY KEY AUTOINCREMENT,
+    NomeUsuario NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    EmailUsuario NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    Senha NVARCHAR(100) NOT NULL,
+    IndAtivo BIT NOT NULL DEFAULT 0
+);
+CREATE TABLE Manutencao (
+    CodManutencao INTEGER PRIMARY KEY AUTOINCREMENT,
+    NomeManutencao NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    UrlManutencao NVARCHAR(200) NOT NULL COLLATE NOCASE
+);
+CREATE TABLE Permissao (
+    CodUsuarioManutencao INTEGER NOT NULL,
+    CodManutencao INTEGER NOT NULL,
+    PRIMARY KEY (CodUsuarioManutencao, CodManutencao),
+    FOREIGN KEY (CodManutencao) REFERENCES Manutencao(CodManutencao),
+    FOREIGN KEY (CodUsuarioManutencao) REFERENCES UsuarioManutencao(CodUsuarioManutencao)
+);
+CREATE TABLE Parametros (
+    CodParametro INTEGER PRIMARY KEY AUTOINCREMENT,
+    NomeParametro NVARCHAR(100) COLLATE NOCASE,
+    ValorParametro NVARCHAR(500) NOT NULL COLLATE NOCASE,
+    DataAlteracao DATETIME NOT NULL
+);
+CREATE TABLE Servicos (
+    CodServico INTEGER PRIMARY KEY AUTOINCREMENT,
+    NomeServico NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    DescricaoServico NVARCHAR(500) COLLATE NOCASE,
+    ValorServico DECIMAL(10,2) NOT NULL,
+    IndAtivo BIT NOT NULL DEFAULT 0,
+    DataInclusao DATETIME NOT NULL,
+    DataAlteracao DATETIME NOT NULL
+);
+CREATE TABLE Usuarios (
+    CodUsuario INTEGER PRIMARY KEY AUTOINCREMENT,
+    NomeUsuario NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    Login NVARCHAR(50) NOT NULL COLLATE NOCASE,
+    DataNascimento DATETIME,
+    DataAlteracao DATETIME,
+    Cpf NVARCHAR(14) COLLATE NOCASE,
+    IndAtivo BIT NOT NULL DEFAULT 0
+);
+CREATE TABLE TelefonesUsuarios (
+    CodTelefoneUsuario INTEGER PRIMARY KEY AUTOINCREMENT,
+    DDD NVARCHAR(3) NOT NULL COLLATE NOCASE,
+    Telefone NVARCHAR(10) NOT NULL COLLATE NOCASE,
+    DataInclusao DATETIME NOT NULL,
+    DataAlteracao DATETIME NOT NULL,
+    TipoTelefone NVARCHAR(20) COLLATE NOCASE,
+    IndPrincipal BIT NOT NULL DEFAULT 0,
+    CodUsuario INTEGER NOT NULL,
+    FOREIGN KEY (CodUsuario) REFERENCES Usuarios(CodUsuario)
+);
+CREATE TABLE EnderecosUsuarios (
+    CodEnderecoUsuario INTEGER PRIMARY KEY AUTOINCREMENT,
+    Logradouro NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    Numero NVARCHAR(10) NOT NULL COLLATE NOCASE,
+    Complemento NVARCHAR(50) COLLATE NOCASE,
+    Bairro NVARCHAR(60) NOT NULL COLLATE NOCASE,
+    Cidade NVARCHAR(60) NOT NULL COLLATE NOCASE,
+    UF NVARCHAR(2) NOT NULL COLLATE NOCASE,
+    CEP NVARCHAR(9) NOT NULL COLLATE NOCASE,
+    CodUsuario INTEGER NOT NULL,
+    FOREIGN KEY (CodUsuario) REFERENCES Usuarios(CodUsuario)
+);
+CREATE TABLE UsuarioEmails (
+    CodUsuarioEmail INTEGER PRIMARY KEY AUTOINCREMENT,
+    EnderecoEmail NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    IndPrincipal BIT NOT NULL DEFAULT 0,
+    CodUsuario INTEGER NOT NULL,
+    FOREIGN KEY (CodUsuario) REFERENCES Usuarios(CodUsuario)
+);
+CREATE TABLE Emails (
+    CodEmail INTEGER PRIMARY KEY AUTOINCREMENT,
+    Assunto NVARCHAR(200) NOT NULL COLLATE NOCASE,
+    Corpo NVARCHAR(4000) COLLATE NOCASE,
+    Remetente NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    DataEnvio DATETIME NOT NULL,
+    IndEnviado BIT NOT NULL DEFAULT 0
+);
+CREATE TABLE EmailAnexos (
+    CodEmailAnexo INTEGER PRIMARY KEY AUTOINCREMENT,
+    NomeArquivo NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    TamanhoBytes INTEGER NOT NULL,
+    CodEmail INTEGER NOT NULL,
+    FOREIGN KEY (CodEmail) REFERENCES Emails(CodEmail)
+);
+CREATE TABLE EmailDestinatarios (
+    CodEmailDestinatario INTEGER PRIMARY KEY AUTOINCREMENT,
+    NomeDestinatario NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    EnderecoEmail NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    IndLido BIT NOT NULL DEFAULT 0,
+    CodEmail INTEGER NOT NULL,
+    FOREIGN KEY (CodEmail) REFERENCES Emails(CodEmail)
+);
+CREATE TABLE Pedidos (
+    CodPedido INTEGER PRIMARY KEY AUTOINCREMENT,
+    DataPedido DATETIME NOT NULL,
+    QuantidadeItens INTEGER NOT NULL,
+    ValorTotal DECIMAL(10,2) NOT NULL,
+    Situacao NVARCHAR(20) NOT NULL COLLATE NOCASE,
+    IndPago BIT NOT NULL DEFAULT 0,
+    CodUsuario INTEGER NOT NULL,
+    FOREIGN KEY (CodUsuario) REFERENCES Usuarios(CodUsuario)
+);
+CREATE TABLE PedidoItens (
+    CodPedidoItem INTEGER PRIMARY KEY AUTOINCREMENT,
+    Descricao NVARCHAR(100) NOT NULL COLLATE NOCASE,
+    Quantidade INTEGER NOT NULL,
+    ValorUnitario DECIMAL(10,2) NOT NULL,
+    CodPedido INTEGER NOT NULL,
+    FOREIGN KEY (CodPedido) REFERENCES Pedidos(CodPedido)
+);
+CREATE TABLE PedidoPagamentos (
+    CodPedidoPagamento INTEGER PRIMARY KEY AUTOINCREMENT,
+    FormaPagamento NVARCHAR(30) NOT NULL COLLATE NOCASE,
+    Valor DECIMAL(10,2) NOT NULL,
+    DataPagamento DATETIME NOT NULL,
+    CodPedido INTEGER NOT NULL,
+    FOREIGN KEY (CodPedido) REFERENCES Pedidos(CodPedido)
+);
+CREATE UNIQUE INDEX IX_Usuarios ON Usuarios (Login);
