@@ -29,7 +29,7 @@ Partial Public Class Site
         ' footer row is bound.
         If e.Item.ItemType = ListItemType.Footer Then
             Dim lnkAlterarSenha As HyperLink = e.Item.FindControl("lnkAlterarSenha")
-            lnkAlterarSenha.NavigateUrl = "usuariomanutencaos/AlterarSenha.aspx"
+            lnkAlterarSenha.NavigateUrl = "/UsuarioManutencaos/AlterarSenha.aspx"
         End If
     End Sub
 

@@ -77,10 +77,11 @@ Partial Public Class ParametroEdit
     End Enum
 
     ''' <summary>
-    ''' Only the value and the change time are written. Every other field keeps what the object
-    ''' already held, which for an update is the stored record.
+    ''' The value and the change time are written, and the name on insert. Every other field keeps
+    ''' what the object already held, which for an update is the stored record.
     ''' </summary>
     Private Sub PreencherObjeto(ByRef oParametro As VOL.EvimailContext.Parametro, ByVal acao As acao)
+        If acao = acao.cadastrar Then oParametro.NomeParametro = txtNomeParametro.Text
         oParametro.ValorParametro = txtValorParametro.Text
         oParametro.DataAlteracao = DateTime.Now
     End Sub

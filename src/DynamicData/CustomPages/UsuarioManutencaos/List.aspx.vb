@@ -38,7 +38,7 @@ Partial Class ListUsuarioManutencaos
             For Each parameter As String In parameters
 
                 ' Loop each QueryString to set parameter
-                If qs(parameter) <> "I" Then  'Necessario somente nas tabelas de relação ( uma para muitos e a Tabela secundaria entra no modo de insert sozinha)
+                If qs(parameter) <> "I" And parameter <> "CodSucesso" Then  'Necessario somente nas tabelas de relação ( uma para muitos e a Tabela secundaria entra no modo de insert sozinha)
                     ' Every other key must be a column name of this table, since its type comes
                     ' from GetColumn.
                     GridDataSource.WhereParameters.Add(parameter, table.GetColumn(parameter).TypeCode, qs(parameter))
