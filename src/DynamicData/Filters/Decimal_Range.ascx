@@ -1,0 +1,3 @@
+<%@ Control Language="C#" Inherits="Manutencao.Decimal_Range" %>
+de <asp:TextBox ID="tbMin" runat="server" AutoPostBack="true" Columns="10" />
+até <asp:TextBox ID="tbMax" runat="server" AutoPostBack="true" Columns="10" />
