@@ -16,11 +16,13 @@ Public Class Global_asax
         ' Registra seu DbContext
         ' se você possuir mais de um contexto
         ' crie uma linha RegisterDataContext para cada um delas
-        model.RegisterContext(GetType(VOL.EvimailDataContext), New ContextConfiguration() With {.ScaffoldAllTables = True})
+        model.RegisterContext(New DynamicDataMono.LinqToSqlDataModelProvider(GetType(VOL.EvimailDataContext)), New ContextConfiguration() With {.ScaffoldAllTables = True})
+        model.FieldTemplateFactory = New DynamicDataMono.FieldTemplateFactory(model)
 
         routes.Add(New DynamicDataRoute("{table}/{action}.aspx") With { _
             .Constraints = New RouteValueDictionary(New With {.action = "List|Details|Edit|Insert|Relatorio|AlterarSenha"}), _
-            .Model = model})
+            .Model = model, .RouteHandler = New DynamicDataMono.DynamicDataRouteHandler()})
+        routes.Add(New DynamicDataRoute("{table}/ListDetails.aspx") With {.Action = PageAction.List, .ViewName = "ListDetails", .Model = model, .RouteHandler = New DynamicDataMono.DynamicDataRouteHandler()})
 
     End Sub
 

@@ -6,7 +6,7 @@ Imports System.Web.DynamicData
 
 
 Partial Public Class FilterUserControl
-    Inherits System.Web.DynamicData.FilterUserControlBase
+    Inherits DynamicDataMono.FilterUserControlBase
 
     Public Overrides ReadOnly Property SelectedValue() As String
         Get

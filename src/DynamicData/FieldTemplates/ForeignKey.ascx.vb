@@ -2,7 +2,7 @@ Imports System.ComponentModel.DataAnnotations
 Imports System.Web.DynamicData
 
 Partial Public Class ForeignKeyField
-    Inherits System.Web.DynamicData.FieldTemplateUserControl
+    Inherits DynamicDataMono.FieldTemplateUserControl
 
     ''' <summary>
     ''' Links are on by default, and a page can turn them off per field.

@@ -2,7 +2,7 @@ Imports System.ComponentModel.DataAnnotations
 Imports System.Web.DynamicData
 
 Partial Public Class Integer_EditField
-    Inherits System.Web.DynamicData.FieldTemplateUserControl
+    Inherits DynamicDataMono.FieldTemplateUserControl
 
     Public Overrides ReadOnly Property DataControl() As System.Web.UI.Control
         Get

@@ -2,7 +2,7 @@ Imports System.ComponentModel.DataAnnotations
 Imports System.Web.DynamicData
 
 Partial Public Class TextField
-    Inherits System.Web.DynamicData.FieldTemplateUserControl
+    Inherits DynamicDataMono.FieldTemplateUserControl
 
     ''' <summary>
     ''' Dynamic Data reads and writes the field through this literal.

@@ -7,7 +7,7 @@ Imports System.Web.UI.WebControls
 ''' Text edit template. It sizes the box from the column and sets up its validators.
 ''' </summary>
 Public Class Text_EditField
-    Inherits System.Web.DynamicData.FieldTemplateUserControl
+    Inherits DynamicDataMono.FieldTemplateUserControl
 
     Protected TextBox1 As Global.System.Web.UI.WebControls.TextBox
     Protected RequiredFieldValidator1 As Global.System.Web.UI.WebControls.RequiredFieldValidator

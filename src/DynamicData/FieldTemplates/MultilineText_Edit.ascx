@@ -1,0 +1,5 @@
+<%@ Control Language="C#" Inherits="Manutencao.MultilineText_EditField" %>
+<asp:TextBox ID="TextBox1" runat="server" TextMode="MultiLine" Columns="80" Rows="5" />
+<asp:RequiredFieldValidator ID="RequiredFieldValidator1" runat="server" ControlToValidate="TextBox1" Display="Dynamic" Enabled="false" />
+<asp:RegularExpressionValidator ID="RegularExpressionValidator1" runat="server" ControlToValidate="TextBox1" Display="Dynamic" Enabled="false" />
+<asp:DynamicValidator ID="DynamicValidator1" runat="server" ControlToValidate="TextBox1" Display="Dynamic" EnableClientScript="false" />

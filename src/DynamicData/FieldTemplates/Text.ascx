@@ -1,0 +1,2 @@
+<%@ Control Language="C#" Inherits="Manutencao.TextField" %>
+<asp:Literal ID="Literal1" runat="server" />
