@@ -87,7 +87,7 @@ Partial Public Class TelefonesUsuarioList
 
             If e.Row.RowIndex > 0 Then
                 'Os valores a partir de 1, recebem delete habilitado
-                Dim LINKdELETE_2 As LinkButton = GridView1.Rows(0).FindControl("DeleteLinkButton")
+                Dim LINKdELETE_2 As LinkButton = e.Row.FindControl("DeleteLinkButton")
                 LINKdELETE_2.Visible = True
 
             Else
