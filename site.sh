@@ -77,7 +77,9 @@ case "${1:-}" in
   reset-db) make_db ;;
   test)
     build tests/Tests.vbproj
-    mono "$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe" \
-      "$root/tests/bin/Tests.dll" -noshadow -parallel none ;;
+    # The runner runs from the tests' folder with their config: Mono hangs unloading a test AppDomain.
+    cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.* "$root/tests/bin/"
+    cp "$root/tests/bin/Tests.dll.config" "$root/tests/bin/xunit.console.exe.config"
+    mono "$root/tests/bin/xunit.console.exe" "$root/tests/bin/Tests.dll" -noappdomain -parallel none ;;
   *) echo "usage: $0 build|start|stop|reset-db|test" >&2; exit 2 ;;
 esac

@@ -30,8 +30,9 @@ Namespace Catalyst.Web.DynamicData
         End Property
 
         Private Shared Function Find(c As Control) As DynamicLinqDataSource
+            ' Data-bound controls are not searched: reading their Controls before view state loads loses their rows.
             For Each ch As Control In c.Controls
-                Dim d = If(TryCast(ch, DynamicLinqDataSource), Find(ch))
+                Dim d = If(TryCast(ch, DynamicLinqDataSource), If(TypeOf ch Is DataBoundControl, Nothing, Find(ch)))
                 If d IsNot Nothing Then Return d
             Next
             Return Nothing

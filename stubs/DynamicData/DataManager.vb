@@ -73,6 +73,10 @@ Namespace DynamicDataMono
             Return Not String.IsNullOrEmpty(c.UIHint) OrElse Not (c.IsGenerated OrElse c.IsCustomProperty)
         End Function
 
+        ' Mono makes a grid's rows from view state before Page_Load, where a page sets its own generator: until
+        ' then the columns that generator chose for the page last time stand in, so the rows match their state.
+        Private Shared ReadOnly Chosen As New System.Collections.Concurrent.ConcurrentDictionary(Of String, IEnumerable(Of String))
+
         Friend ReadOnly Property Keys As String()
             Get
                 Return _table.PrimaryKeyColumns.Select(Function(k) k.Name).ToArray()
@@ -84,8 +88,14 @@ Namespace DynamicDataMono
             ' A details view takes the columns as the model declares them: a list page may switch a column's
             ' Scaffold off on the shared table (Servicos' column 6) for its own grid.
             Dim scaffold As Func(Of MetaColumn, Boolean) = If(_first, AddressOf ModelScaffold, Function(x As MetaColumn) x.Scaffold)
-            Dim names = If(_inner Is Nothing, _table.Columns.Where(Function(x) scaffold(x) AndAlso Not x.IsForeignKeyComponent).Select(Function(x) x.Name),
-                           _inner.GenerateFields(control).OfType(Of System.Web.DynamicData.DynamicField)().Select(Function(f) f.DataField))
+            Dim key = control.Page.GetType().FullName & "|" & control.UniqueID
+            Dim names As IEnumerable(Of String) = Nothing
+            If _inner IsNot Nothing Then
+                names = _inner.GenerateFields(control).OfType(Of System.Web.DynamicData.DynamicField)().Select(Function(f) f.DataField).ToArray()
+                Chosen(key) = names
+            ElseIf Not Chosen.TryGetValue(key, names) Then
+                names = _table.Columns.Where(Function(x) scaffold(x) AndAlso Not x.IsForeignKeyComponent).Select(Function(x) x.Name)
+            End If
             For Each col In names.Select(Function(n) _table.GetColumn(n))
                 generated.Add(New DynamicField() With {.DataField = col.Name, .HeaderText = col.DisplayName,
                     .SortExpression = If(col.IsBinaryData OrElse TypeOf col Is MetaChildrenColumn, "", col.SortExpression)})

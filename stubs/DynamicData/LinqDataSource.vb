@@ -119,6 +119,12 @@ Namespace DynamicDataMono
             End Get
         End Property
 
+        ' Mono's LoadViewState reads the lazily made parameter collections directly: make them first.
+        Protected Overrides Sub LoadViewState(savedState As Object)
+            Dim made As Object() = {WhereParameters, OrderByParameters, GroupByParameters, OrderGroupsByParameters, SelectNewParameters, InsertParameters, UpdateParameters, DeleteParameters}
+            MyBase.LoadViewState(savedState)
+        End Sub
+
         Private _context As DataContext
 
         Private Function GetContext() As DataContext
