@@ -181,6 +181,10 @@ Public Class DynamicDataTests
             ' Text_Edit narrows a short column (UF, 2) and limits its length.
             c.GetPage("/EnderecosUsuarios/Edit.aspx?CodEnderecoUsuario=" & New VOL.EvimailDataContext().EnderecosUsuarios.First().CodEnderecoUsuario)
             Assert.Matches("size=""2"" maxlength=""2""[^>]*__UF", c.Html)
+
+            ' A long text's hint gives MultilineText_Edit.
+            c.GetPage("/Emails/Edit.aspx?CodEmail=1")
+            Assert.Matches("<textarea[^>]*__Corpo\$TextBox1", c.Html)
         Finally
             Apagar()
         End Try

@@ -1,7 +1,8 @@
 Imports System.ComponentModel.DataAnnotations
 
 ' The filter template (~/DynamicData/Filters) each list column filters with, where its kind does not
-' choose one (foreign keys take ForeignKey and booleans Boolean by themselves).
+' choose one (foreign keys take ForeignKey and booleans Boolean by themselves), and the field template of
+' long texts.
 
 Namespace Global.VOL.EvimailContext
 
@@ -32,6 +33,12 @@ Namespace Global.VOL.EvimailContext
     End Class
     Friend Class PedidoItemMetadata
         <FilterUIHint("Integer_Range")> Public Property Quantidade As Object
+    End Class
+
+    <MetadataType(GetType(EmailMetadata))> Partial Public Class Email
+    End Class
+    Friend Class EmailMetadata
+        <UIHint("MultilineText")> Public Property Corpo As Object
     End Class
 
 End Namespace

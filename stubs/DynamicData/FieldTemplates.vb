@@ -185,6 +185,7 @@ Namespace DynamicDataMono
         End Sub
 
         Public Overrides Function GetFieldTemplateVirtualPath(column As MetaColumn, mode As DataBoundControlMode, uiHint As String) As String
+            If String.IsNullOrEmpty(uiHint) Then uiHint = column.UIHint ' Mono's factory ignores the column's own hint
             Dim p = MyBase.GetFieldTemplateVirtualPath(column, mode, uiHint)
             If mode = DataBoundControlMode.Insert AndAlso (p Is Nothing OrElse Not p.EndsWith("_Insert.ascx")) Then
                 p = MyBase.GetFieldTemplateVirtualPath(column, DataBoundControlMode.Edit, uiHint)
