@@ -93,6 +93,40 @@ Public Class CustomPageTests
         End Using
     End Sub
 
+    ' Job 11: a date the column can't take is refused by the field's DynamicValidator: the page stays with the
+    ' message and nothing of the row is saved.
+    <Fact>
+    Public Sub Usuarios_DataInvalidaFicaNaPaginaComAMensagem()
+        Dim c = SiteClient.Admin()
+        Dim antes As VOL.EvimailContext.Usuario
+        Using db As New EvimailDataContext()
+            antes = db.Usuarios.Single(Function(u) u.CodUsuario = 2)
+        End Using
+        c.GetPage("/Usuarios/Edit.aspx?CodUsuario=2")
+        Clicar(c, "Update", New Dictionary(Of String, String) From {{"__NomeUsuario$TextBox1", "Outro Nome"}, {"__DataNascimento$TextBox1", "31/31/1985"}})
+        Assert.Equal(HttpStatusCode.OK, c.Status)
+        Assert.EndsWith("/Usuarios/Edit.aspx?CodUsuario=2", c.Url)
+        Dim resumo = Regex.Match(c.Html, "id=""ctl00_ContentPlaceHolder1_ValidationSummary1"".*?</div>", RegexOptions.Singleline).Value
+        Assert.Contains("O campo DataNascimento não aceita o valor informado.", WebUtility.HtmlDecode(resumo))
+        Assert.Contains("value=""31/31/1985""", c.Html)
+        Using db As New EvimailDataContext()
+            Dim depois = db.Usuarios.Single(Function(u) u.CodUsuario = 2)
+            Assert.Equal({antes.NomeUsuario, CStr(antes.DataNascimento)}, {depois.NomeUsuario, CStr(depois.DataNascimento)})
+        End Using
+    End Sub
+
+    ' Job 11: in a browser the page's validators all take part in its client validation (each has its
+    ' evaluationfunction), so Update posts.
+    <Fact>
+    Public Sub Usuarios_EdicaoValidadoresDoClienteTemFuncao()
+        Dim c As New SiteClient("Mozilla/5.0 (X11; Linux x86_64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0 Safari/537.36")
+        c.SignIn("admin@manutencao.example", "admin123")
+        c.GetPage("/Usuarios/Edit.aspx?CodUsuario=2")
+        Dim ids = Regex.Matches(Regex.Match(c.Html, "var Page_Validators = +new Array\((.*?)\);").Groups(1).Value, "getElementById \('([^']+)'\)").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
+        Assert.NotEmpty(ids)
+        Assert.All(ids, Sub(id) Assert.Contains(id & ".evaluationfunction = ", c.Html))
+    End Sub
+
     ' Job 12: the user's phones only, without the columns ListDataSource leaves out; delete past the first row only.
     <Fact>
     Public Sub Telefones_ListaDoUsuarioSemAsColunasRetiradas()

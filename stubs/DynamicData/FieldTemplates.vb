@@ -6,7 +6,8 @@
 '   (set on the model in Global.asax.vb);
 '   it also completes the model's foreign-key columns (see DataModelProvider.vb).
 ' - DynamicField: Mono's renders empty cells and throws in ExtractValuesFromCell (tag-mapped).
-' - DynamicValidator: Mono's reports invalid inside templates (tag-mapped).
+' - DynamicValidator: Mono's reports invalid inside templates and never hears of the data source's
+'   exceptions (tag-mapped); this one shows its column's conversion error, on the server only.
 ' - DynamicHyperLink (markup prefix "ddm"; Mono has none): a link to a page action for the row it is in.
 Imports System.Collections
 Imports System.Collections.Specialized
@@ -324,6 +325,52 @@ Namespace DynamicDataMono
         Protected Overrides Function EvaluateIsValid() As Boolean
             Return ValidationException Is Nothing
         End Function
+
+        ' Checked on the server only: Mono's validation script calls an evaluationfunction this one has not.
+        Protected Overrides Function DetermineRenderUplevel() As Boolean
+            Return False
+        End Function
+
+        ' The data control holding the field template (Mono's looks for the data source from the validator itself).
+        Private Function DataControl() As DataBoundControl
+            Dim c As Control = Parent
+            While c IsNot Nothing AndAlso Not TypeOf c Is DataBoundControl
+                c = c.Parent
+            End While
+            Return DirectCast(c, DataBoundControl)
+        End Function
+
+        Protected Overrides Sub OnInit(e As EventArgs)
+            MyBase.OnInit(e)
+            Dim dds = TryCast(DataControl()?.DataSourceObject, IDynamicDataSource)
+            If dds IsNot Nothing Then AddHandler dds.Exception, Sub(s, a) ValidateException(a.Exception)
+        End Sub
+
+        ' Takes the data source's conversion error of its column; the row keeps its input and the page its
+        ' messages, and the exception counts as handled.
+        Protected Overrides Sub ValidateException(exception As Exception)
+            Dim errors = TryCast(exception, LinqDataSourceValidationException)?.InnerExceptions
+            Dim found As Exception = Nothing
+            If Column Is Nothing OrElse errors Is Nothing OrElse Not errors.TryGetValue(Column.Name, found) Then Return
+            ValidationException = found
+            ErrorMessage = HttpUtility.HtmlEncode(found.Message)
+            Text = ErrorMessage
+            Validate()
+            Dim host = DataControl()
+            Dim dv = TryCast(host, DetailsView), gv = TryCast(host, GridView)
+            If dv IsNot Nothing Then
+                AddHandler dv.ItemUpdated, Sub(s, a)
+                                               a.ExceptionHandled = True : a.KeepInEditMode = True
+                                           End Sub
+                AddHandler dv.ItemInserted, Sub(s, a)
+                                                a.ExceptionHandled = True : a.KeepInInsertMode = True
+                                            End Sub
+            ElseIf gv IsNot Nothing Then
+                AddHandler gv.RowUpdated, Sub(s, a)
+                                              a.ExceptionHandled = True : a.KeepInEditMode = True
+                                          End Sub
+            End If
+        End Sub
     End Class
 
     Public Class DynamicHyperLink

@@ -220,8 +220,11 @@ Namespace DynamicDataMono
             Return rows
         End Function
 
+        ' A value its column's type can't take is not set: all such are thrown together, by column, for the
+        ' columns' DynamicValidators.
         Private Shared Sub SetValues(entity As Object, mt As MetaType, values As IDictionary, skipKeys As Boolean, Optional oldValues As IDictionary = Nothing)
             If values Is Nothing Then Return
+            Dim errors As New Dictionary(Of String, Exception)
             For Each de As DictionaryEntry In values
                 ' A value the form shows unchanged stays as stored (a date's milliseconds are not in its box).
                 If oldValues IsNot Nothing AndAlso oldValues.Contains(de.Key) AndAlso Equals(Convert.ToString(oldValues(de.Key)), Convert.ToString(de.Value)) Then Continue For
@@ -231,13 +234,20 @@ Namespace DynamicDataMono
                     If dm.IsDbGenerated AndAlso Not skipKeys Then Exit For
                     Dim pi = TryCast(dm.Member, Reflection.PropertyInfo)
                     If pi Is Nothing OrElse Not pi.CanWrite Then Exit For
-                    Dim v = LinqDataSource.ConvertTo(de.Value, pi.PropertyType)
+                    Dim v As Object
+                    Try
+                        v = LinqDataSource.ConvertTo(de.Value, pi.PropertyType)
+                    Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+                        errors(dm.Name) = New FormatException("O campo " & dm.Name & " não aceita o valor informado.", ex)
+                        Exit For
+                    End Try
                     ' No value for a non-nullable value column (a disabled box posts nothing): left as it is.
                     If v Is Nothing AndAlso pi.PropertyType.IsValueType AndAlso System.Nullable.GetUnderlyingType(pi.PropertyType) Is Nothing Then Exit For
                     If Not Equals(pi.GetValue(entity, Nothing), v) Then pi.SetValue(entity, v, Nothing)
                     Exit For
                 Next
             Next
+            If errors.Count > 0 Then Throw New LinqDataSourceValidationException(errors.Values.First().Message, errors)
         End Sub
 
         Private Function FindByKey(dc As DataContext, keys As IDictionary, oldValues As IDictionary) As Object
@@ -270,7 +280,7 @@ Namespace DynamicDataMono
                 dc.SubmitChanges()
                 entity = e.NewObject
             Catch ex As Exception
-                Return Failed(ex, AddressOf OnInserted)
+                Return Failed(ex, AddressOf OnInserted, DynamicDataSourceOperation.Insert)
             End Try
             OnInserted(New LinqDataSourceStatusEventArgs(entity))
             Return 1
@@ -287,7 +297,7 @@ Namespace DynamicDataMono
                 If e.Cancel Then Return 0
                 dc.SubmitChanges()
             Catch ex As Exception
-                Return Failed(ex, AddressOf OnUpdated)
+                Return Failed(ex, AddressOf OnUpdated, DynamicDataSourceOperation.Update)
             End Try
             OnUpdated(New LinqDataSourceStatusEventArgs(entity))
             Return 1
@@ -304,15 +314,17 @@ Namespace DynamicDataMono
                 dc.GetTable(entity.GetType()).DeleteOnSubmit(entity)
                 dc.SubmitChanges()
             Catch ex As Exception
-                Return Failed(ex, AddressOf OnDeleted)
+                Return Failed(ex, AddressOf OnDeleted, DynamicDataSourceOperation.Delete)
             End Try
             OnDeleted(New LinqDataSourceStatusEventArgs(entity))
             Return 1
         End Function
 
-        ' Raises the -ed event with the exception; unhandled, it goes on to the data-bound control's callback.
-        Private Function Failed(ex As Exception, raise As Action(Of LinqDataSourceStatusEventArgs)) As Integer
+        ' Raises the Exception event (the DynamicValidators') and the -ed event with the exception; unhandled,
+        ' it goes on to the data-bound control's callback.
+        Private Function Failed(ex As Exception, raise As Action(Of LinqDataSourceStatusEventArgs), op As DynamicDataSourceOperation) As Integer
             _context = Nothing
+            OnException(New DynamicValidatorEventArgs(ex, op))
             Dim e As New LinqDataSourceStatusEventArgs(ex)
             raise(e)
             If Not e.ExceptionHandled Then Throw ex

@@ -14,9 +14,11 @@ Public Class SiteClient
     Public Property Url As String = ""
     Public Property Status As HttpStatusCode
 
-    Public Sub New()
+    ''' <summary>A user agent given (a browser's) makes the site send its client script.</summary>
+    Public Sub New(Optional userAgent As String = Nothing)
         http = New HttpClient(New HttpClientHandler() With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = True})
         http.Timeout = TimeSpan.FromSeconds(120)
+        If userAgent IsNot Nothing Then http.DefaultRequestHeaders.UserAgent.ParseAdd(userAgent)
     End Sub
 
     Public Shared Function SignedIn(email As String, senha As String) As SiteClient
