@@ -182,9 +182,11 @@ Public Class DynamicDataTests
             c.GetPage("/EnderecosUsuarios/Edit.aspx?CodEnderecoUsuario=" & New VOL.EvimailDataContext().EnderecosUsuarios.First().CodEnderecoUsuario)
             Assert.Matches("size=""2"" maxlength=""2""[^>]*__UF", c.Html)
 
-            ' A long text's hint gives MultilineText_Edit.
+            ' A long text's hint gives MultilineText_Edit, whose box holds exactly the stored text (after the newline browsers drop).
             c.GetPage("/Emails/Edit.aspx?CodEmail=1")
-            Assert.Matches("<textarea[^>]*__Corpo\$TextBox1", c.Html)
+            Dim caixa = Regex.Match(c.Html, "<textarea[^>]*__Corpo\$TextBox1""[^>]*>\r?\n(.*?)</textarea>", RegexOptions.Singleline)
+            Assert.True(caixa.Success, "textarea")
+            Assert.Equal(New VOL.EvimailDataContext().Emails.Single(Function(x) x.CodEmail = 1).Corpo, Net.WebUtility.HtmlDecode(caixa.Groups(1).Value))
         Finally
             Apagar()
         End Try

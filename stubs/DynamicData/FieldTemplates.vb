@@ -163,6 +163,15 @@ Namespace DynamicDataMono
             Return ResolveUrl(path) & "?" & String.Join("&", q)
         End Function
 
+        ' Mono's multi-line TextBox writes a line break and then its text through the indenting writer: with no
+        ' indentation the textarea holds exactly its text.
+        Protected Overrides Sub Render(writer As HtmlTextWriter)
+            Dim indent = writer.Indent
+            writer.Indent = 0
+            MyBase.Render(writer)
+            writer.Indent = indent
+        End Sub
+
         ' Mono's throws; a template that shows a value only (Children in edit mode) gives none.
         Protected Overrides Sub ExtractValues(dictionary As IOrderedDictionary)
         End Sub
