@@ -140,7 +140,7 @@ Public Class CustomPageTests
         End Using
         Dim cabecalho = String.Join("", Regex.Matches(html, "<th[^>]*>.*?</th>").Cast(Of Match).Select(Function(m) m.Value))
         Assert.Contains(">Telefone<", cabecalho)
-        For Each coluna In {"DataInclusao", "DataAlteracao", "Usuario"}
+        For Each coluna In {"DataInclusao", "DataAlteracao", "Usuario", "CodUsuario"}
             Assert.DoesNotContain(">" & coluna & "<", cabecalho)
         Next
         Dim linhas = Regex.Split(html, "<tr>").Skip(2).ToList()

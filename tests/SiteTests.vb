@@ -257,6 +257,19 @@ Public Class SiteTests
     End Sub
 
     ' ---------- job 9: parameters ----------
+    <Fact> Public Sub Parametro_ListSortsByAHeaderBothWays()
+        Dim c = SiteClient.Admin()
+        c.GetPage("/Parametros/List.aspx")
+        Dim nomes = New VOL.EvimailDataContext().Parametros.Select(Function(x) x.NomeParametro).ToList().OrderBy(Function(n) n, StringComparer.Ordinal).ToList()
+        For Each ordem In {nomes, Enumerable.Reverse(nomes).ToList()}
+            Dim link = Regex.Match(Net.WebUtility.HtmlDecode(c.Html), "__doPostBack\('([^']*)','(Sort\$[^']*)'\)"">Nome</a>")
+            Assert.True(link.Success, "sort link")
+            c.Post(eventTarget:=link.Groups(1).Value, eventArgument:=link.Groups(2).Value)
+            Dim grade = Regex.Matches(c.Html, "Insert\.aspx\?CodParametro=\d+"".*?<td>([^<]*)</td>", RegexOptions.Singleline).Cast(Of Match).Select(Function(m) m.Groups(1).Value.Trim()).ToList()
+            Assert.Equal(ordem.Take(10), grade)
+        Next
+    End Sub
+
     <Fact> Public Sub Parametro_InsertThenUpdate()
         Dim nome = "Teste" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Try

@@ -35,12 +35,12 @@ Namespace DynamicDataMono
                 Dim gv = TryCast(child, GridView), dv = TryCast(child, DetailsView)
                 If gv IsNot Nothing Then
                     If gv.ColumnsGenerator Is Nothing OrElse TypeOf gv.ColumnsGenerator Is FieldGenerator Then Continue For
-                    Dim g = FieldGenerator.For(gv, gv.Columns, False, gv.ColumnsGenerator)
+                    Dim g = FieldGenerator.For(gv, gv.Columns, False, gv.ColumnsGenerator, Me)
                     gv.ColumnsGenerator = g
                     If g IsNot Nothing AndAlso gv.DataKeyNames.Length = 0 Then gv.DataKeyNames = g.Keys
                 ElseIf dv IsNot Nothing Then
                     If dv.RowsGenerator Is Nothing OrElse TypeOf dv.RowsGenerator Is FieldGenerator Then Continue For
-                    Dim g = FieldGenerator.For(dv, dv.Fields, True, dv.RowsGenerator)
+                    Dim g = FieldGenerator.For(dv, dv.Fields, True, dv.RowsGenerator, Me)
                     dv.RowsGenerator = g
                     If g IsNot Nothing AndAlso dv.DataKeyNames.Length = 0 Then dv.DataKeyNames = g.Keys
                 ElseIf Not (TypeOf child Is BaseDataBoundControl OrElse TypeOf child Is Repeater OrElse TypeOf child Is BaseDataList) Then
@@ -48,34 +48,42 @@ Namespace DynamicDataMono
                 End If
             Next
         End Sub
+
+        ' Mono makes a grid's rows from view state before Page_Load, where a page sets its own generator: until
+        ' then the columns that generator chose for the page last time, kept here, stand in, so the rows match
+        ' their state.
+        Friend Property Chosen(controlId As String) As String()
+            Get
+                Return DirectCast(ViewState("columns:" & controlId), String())
+            End Get
+            Set(value As String())
+                ViewState("columns:" & controlId) = value
+            End Set
+        End Property
     End Class
 
     Friend Class FieldGenerator
         Implements IAutoFieldGenerator
 
         Private ReadOnly _table As MetaTable, _declared As DataControlFieldCollection, _first As Boolean
-        Private ReadOnly _inner As IAutoFieldGenerator
+        Private ReadOnly _inner As IAutoFieldGenerator, _manager As DynamicDataManager
 
-        Private Sub New(table As MetaTable, declared As DataControlFieldCollection, first As Boolean, inner As IAutoFieldGenerator)
-            _table = table : _declared = declared : _first = first
+        Private Sub New(table As MetaTable, declared As DataControlFieldCollection, first As Boolean, inner As IAutoFieldGenerator, manager As DynamicDataManager)
+            _table = table : _declared = declared : _first = first : _manager = manager
             ' Mono's own generator (RegisterControl) is replaced; a page's generator chooses the columns.
             If inner.GetType().DeclaringType IsNot GetType(System.Web.DynamicData.DynamicDataManager) Then _inner = inner
         End Sub
 
-        Friend Shared Function [For](c As DataBoundControl, declared As DataControlFieldCollection, first As Boolean, inner As IAutoFieldGenerator) As FieldGenerator
+        Friend Shared Function [For](c As DataBoundControl, declared As DataControlFieldCollection, first As Boolean, inner As IAutoFieldGenerator, manager As DynamicDataManager) As FieldGenerator
             Dim dds = TryCast(c.DataSourceObject, IDynamicDataSource)
-            Return If(dds Is Nothing, Nothing, New FieldGenerator(dds.GetTable(), declared, first, inner))
+            Return If(dds Is Nothing, Nothing, New FieldGenerator(dds.GetTable(), declared, first, inner, manager))
         End Function
 
         Private Shared Function ModelScaffold(c As MetaColumn) As Boolean
             Dim a = c.Attributes.OfType(Of System.ComponentModel.DataAnnotations.ScaffoldColumnAttribute)().FirstOrDefault()
             If a IsNot Nothing Then Return a.Scaffold
-            Return Not String.IsNullOrEmpty(c.UIHint) OrElse Not (c.IsGenerated OrElse c.IsCustomProperty)
+            Return Not String.IsNullOrEmpty(c.UIHint) OrElse Not (c.IsGenerated OrElse c.IsCustomProperty OrElse c.IsForeignKeyComponent)
         End Function
-
-        ' Mono makes a grid's rows from view state before Page_Load, where a page sets its own generator: until
-        ' then the columns that generator chose for the page last time stand in, so the rows match their state.
-        Private Shared ReadOnly Chosen As New System.Collections.Concurrent.ConcurrentDictionary(Of String, IEnumerable(Of String))
 
         Friend ReadOnly Property Keys As String()
             Get
@@ -88,13 +96,12 @@ Namespace DynamicDataMono
             ' A details view takes the columns as the model declares them: a list page may switch a column's
             ' Scaffold off on the shared table (Servicos' column 6) for its own grid.
             Dim scaffold As Func(Of MetaColumn, Boolean) = If(_first, AddressOf ModelScaffold, Function(x As MetaColumn) x.Scaffold)
-            Dim key = control.Page.GetType().FullName & "|" & control.UniqueID
-            Dim names As IEnumerable(Of String) = Nothing
+            Dim names As IEnumerable(Of String)
             If _inner IsNot Nothing Then
                 names = _inner.GenerateFields(control).OfType(Of System.Web.DynamicData.DynamicField)().Select(Function(f) f.DataField).ToArray()
-                Chosen(key) = names
-            ElseIf Not Chosen.TryGetValue(key, names) Then
-                names = _table.Columns.Where(Function(x) scaffold(x) AndAlso Not x.IsForeignKeyComponent).Select(Function(x) x.Name)
+                _manager.Chosen(control.UniqueID) = names.ToArray()
+            Else
+                names = If(_manager.Chosen(control.UniqueID), _table.Columns.Where(scaffold).Select(Function(x) x.Name))
             End If
             For Each col In names.Select(Function(n) _table.GetColumn(n))
                 generated.Add(New DynamicField() With {.DataField = col.Name, .HeaderText = col.DisplayName,

@@ -2,8 +2,9 @@
 ' DLinqDataModelProvider): Mono's fills only names (singular table names, no primary keys, column types,
 ' foreign-key or children columns). This one reads the LINQ to SQL attribute mapping. Registered in
 ' Global.asax.vb: model.RegisterContext(New DynamicDataMono.LinqToSqlDataModelProvider(GetType(...)), config).
-' Mono's MetaForeignKeyColumn never sets ParentTable, ForeignKeyNames nor IsPrimaryKeyInThisTable:
-' CompleteForeignKeys fills them from the association (run by DynamicDataMono.FieldTemplateFactory).
+' Mono's MetaForeignKeyColumn never sets ParentTable, ForeignKeyNames nor IsPrimaryKeyInThisTable, and Mono
+' scaffolds the columns of a foreign key: CompleteForeignKeys fills them from the association and turns
+' those columns' Scaffold off (run by DynamicDataMono.FieldTemplateFactory).
 Imports System.Collections.ObjectModel
 Imports System.Data.Linq
 Imports System.Data.Linq.Mapping
@@ -50,6 +51,10 @@ Namespace DynamicDataMono
                     ty.GetProperty("ParentTable", flags).SetValue(fk, model.GetTable(a.ToTable.Name), Nothing)
                     ty.GetProperty("ForeignKeyNames", flags).SetValue(fk, a.ForeignKeyNames, Nothing)
                     ty.GetProperty("IsPrimaryKeyInThisTable", flags).SetValue(fk, a.IsPrimaryKeyInThisTable, Nothing)
+                Next
+                ' A column of a foreign key is shown through its association, unless a hint or attribute says otherwise.
+                For Each c In t.Columns
+                    If c.IsForeignKeyComponent AndAlso String.IsNullOrEmpty(c.UIHint) AndAlso Not c.Attributes.OfType(Of System.ComponentModel.DataAnnotations.ScaffoldColumnAttribute)().Any() Then c.Scaffold = False
                 Next
             Next
         End Sub

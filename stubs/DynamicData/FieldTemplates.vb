@@ -263,9 +263,10 @@ Namespace DynamicDataMono
             End Set
         End Property
 
+        ' None of its own: the column's.
         Public Overrides Property SortExpression As String
             Get
-                Return If(CStr(ViewState("SortExpression")), "")
+                Return If(CStr(ViewState("SortExpression")), If(FindColumn()?.SortExpression, ""))
             End Get
             Set(value As String)
                 ViewState("SortExpression") = value
