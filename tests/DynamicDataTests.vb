@@ -57,7 +57,7 @@ Public Class DynamicDataTests
     ' ---------- job 16: the page templates ----------
     <Fact> Public Sub List_PagesAndSorts()
         Try
-            NovasManutencoes(3)
+            NovasManutencoes(4)
             Dim total = New VOL.EvimailDataContext().Manutencaos.Count()
             Dim c = SiteClient.Admin()
             c.GetPage("/Manutencaos/List.aspx")
@@ -66,7 +66,7 @@ Public Class DynamicDataTests
             c.Post(eventTarget:=P & "GridView1", eventArgument:="Sort$NomeManutencao")
             c.Post(eventTarget:=P & "GridView1", eventArgument:="Sort$NomeManutencao")
             Dim nomes = Regex.Matches(c.Html, ">(ZZ Teste DD \d)\n?<").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToList()
-            Assert.Equal({Nome & " 3", Nome & " 2", Nome & " 1"}, nomes)
+            Assert.Equal({Nome & " 4", Nome & " 3", Nome & " 2", Nome & " 1"}, nomes)
             c.Post(eventTarget:=P & "GridView1", eventArgument:="Page$2")
             Assert.Equal(total - 10, Linhas(c, "CodManutencao"))
             Assert.DoesNotContain(Nome, c.Html)

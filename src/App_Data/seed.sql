@@ -14,8 +14,7 @@ INSERT INTO Manutencao (CodManutencao, NomeManutencao, UrlManutencao) VALUES
     (4, 'Usuários do Site', '/Usuarios/List.aspx'),
     (5, 'Pedidos', '/Pedidos/List.aspx'),
     (6, 'Manutenções', '/Manutencaos/List.aspx'),
-    (7, 'Planilha de comentários', '/xls/comentarios.xls'),
-    (8, 'Manutenções (lista e detalhes)', '/Manutencaos/ListDetails.aspx');
+    (7, 'Planilha de comentários', '/xls/comentarios.xls');
 
 INSERT INTO Permissao (CodUsuarioManutencao, CodManutencao) VALUES
     (1, 1),
@@ -25,7 +24,6 @@ INSERT INTO Permissao (CodUsuarioManutencao, CodManutencao) VALUES
     (1, 5),
     (1, 6),
     (1, 7),
-    (1, 8),
     (2, 1),
     (2, 3),
     (2, 7);
