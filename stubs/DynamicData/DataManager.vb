@@ -79,7 +79,8 @@ Namespace DynamicDataMono
             Return If(dds Is Nothing, Nothing, New FieldGenerator(dds.GetTable(), declared, first, inner, manager))
         End Function
 
-        Private Shared Function ModelScaffold(c As MetaColumn) As Boolean
+        ' The model's own scaffold rule (Mono's, plus: a column of a foreign key is shown through its association).
+        Friend Shared Function ModelScaffold(c As MetaColumn) As Boolean
             Dim a = c.Attributes.OfType(Of System.ComponentModel.DataAnnotations.ScaffoldColumnAttribute)().FirstOrDefault()
             If a IsNot Nothing Then Return a.Scaffold
             Return Not String.IsNullOrEmpty(c.UIHint) OrElse Not (c.IsGenerated OrElse c.IsCustomProperty OrElse c.IsForeignKeyComponent)

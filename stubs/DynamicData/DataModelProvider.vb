@@ -54,7 +54,7 @@ Namespace DynamicDataMono
                 Next
                 ' A column of a foreign key is shown through its association, unless a hint or attribute says otherwise.
                 For Each c In t.Columns
-                    If c.IsForeignKeyComponent AndAlso String.IsNullOrEmpty(c.UIHint) AndAlso Not c.Attributes.OfType(Of System.ComponentModel.DataAnnotations.ScaffoldColumnAttribute)().Any() Then c.Scaffold = False
+                    If c.IsForeignKeyComponent AndAlso Not FieldGenerator.ModelScaffold(c) Then c.Scaffold = False
                 Next
             Next
         End Sub
