@@ -62,12 +62,16 @@ CONF
 }
 
 stop() {
-  [ -f "$run/nginx.pid" ] && nginx -c "$run/nginx.conf" -p "$run" -s stop 2>/dev/null || true
+  local pids=""
+  [ -f "$run/nginx.pid" ] && pids=$(cat "$run/nginx.pid") && nginx -c "$run/nginx.conf" -p "$run" -s stop 2>/dev/null || true
   if [ -f "$run/mono.pid" ]; then
+    pids="$pids $(cat "$run/mono.pid")"
     pkill -P "$(cat "$run/mono.pid")" 2>/dev/null || true
     kill "$(cat "$run/mono.pid")" 2>/dev/null || true
     rm -f "$run/mono.pid"
   fi
+  # Returns once the stopped processes have ended (and let go of their ports), within 10 s.
+  for _ in $(seq 1 50); do kill -0 $pids 2>/dev/null || break; sleep 0.2; done
 }
 
 case "${1:-}" in
