@@ -3,5 +3,9 @@
     <asp:ScriptManagerProxy ID="ScriptManagerProxy1" runat="server" />
     <h2>Bem-vindo à Manutenção</h2>
     <p>Escolha no menu a área que deseja manter.</p>
-    <asp:GridView ID="Menu1" runat="server" AutoGenerateColumns="false" />
+    <asp:GridView ID="Menu1" runat="server" AutoGenerateColumns="false">
+        <Columns>
+            <asp:HyperLinkField HeaderText="Tabela" DataTextField="DisplayName" DataNavigateUrlFields="ListActionPath" />
+        </Columns>
+    </asp:GridView>
 </asp:Content>

@@ -11,6 +11,8 @@ Public Class _Default
                 "sure that at least one data model is registered in Global.asax and scaffolding is " & _
                 "enabled or implement custom pages.")
         End If
+        Menu1.DataSource = table
+        Menu1.DataBind()
     End Sub
 
     ''' <summary>

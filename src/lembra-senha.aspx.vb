@@ -37,8 +37,9 @@ Partial Public Class lembra_senha
 
                 If objUsuario.ReturnCode = 0 Then
                     If (objUsuario.Senha <> "") Then
-                        EnviarSenhaPorEmail(objUsuario.Senha, txtLogin.Text)
-                        Response.Write("<script>location.href='login.aspx?Senha=1';</script>")
+                        If EnviarSenhaPorEmail(objUsuario.Senha, txtLogin.Text) Then
+                            Response.Write("<script>location.href='login.aspx?Senha=1';</script>")
+                        End If
                     Else
                         MessageBox1.ShowMessage("Login inválido!")
                     End If
@@ -58,7 +59,7 @@ Partial Public Class lembra_senha
 
     Private Function ValidarEmail(ByVal email As String) As String
         'Cria uma expressão regular 
-        Dim objRegex As Regex = New Regex("\w+([-+.]\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*")
+        Dim objRegex As Regex = New Regex("^\s*\w+([-+.]\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*\s*$")
         Dim mensagem As String = ""
         Dim FlagEmailPreenchido As Boolean = False
         Dim objUsuarioManutencao As VOL.EvimailContext.UsuarioManutencao = New VOL.EvimailContext.UsuarioManutencao
@@ -90,7 +91,7 @@ Partial Public Class lembra_senha
             Return "1"
         End If
     End Function
-    Private Sub EnviarSenhaPorEmail(ByVal Senha As String, ByVal Identificacao As String)
+    Private Function EnviarSenhaPorEmail(ByVal Senha As String, ByVal Identificacao As String) As Boolean
         Try
             Dim Destinatarios As String
             Destinatarios = ObterEmailUsuario(Identificacao)
@@ -109,6 +110,7 @@ Partial Public Class lembra_senha
                 objEmail.SendMail()
                 LimparFormulario()
                 MessageBox1.ShowMessage("Sua senha foi enviada por e-mail")
+                Return True
             End If
 
 
@@ -116,7 +118,8 @@ Partial Public Class lembra_senha
             objLog.Error("lembra-senha.aspx(EnviarSenhaPorEmail): " & ex.Message)
             MessageBox1.ShowMessage("Erro ao enviar senha por e-mail!")
         End Try
-    End Sub
+        Return False
+    End Function
 
     Private Sub LimparFormulario()
         txtLogin.Text = ""

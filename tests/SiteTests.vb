@@ -172,6 +172,8 @@ Public Class SiteTests
         Assert.Contains("Bem-vindo", c.Html)
         Assert.Contains("ctl00_rptMenu", c.Html)
         Assert.Contains("&copy; " & Now.Year, c.Html)
+        ' The grid of the visible tables, each linking to its list.
+        Assert.Contains("href=""/Pedidos/List.aspx"">Pedidos</a>", Regex.Match(c.Html, "id=""ctl00_ContentPlaceHolder1_Menu1"".*?</table>", RegexOptions.Singleline).Value)
     End Sub
 
     ' ---------- job 6: change own password ----------
@@ -216,6 +218,12 @@ Public Class SiteTests
             u = New BllUsuarioManutencao().ObterDadosPorEmail(email)
             Assert.Equal("Alterado", u.NomeUsuario)
             Assert.Equal("xyz98765", New DESCrypt().Decrypt(u.Senha, Nothing, Nothing))
+            ' The stored password is not sent to the page; an update that leaves it empty keeps it.
+            c.GetPage("/UsuarioManutencaos/Insert.aspx?CodUsuario=" & u.CodUsuarioManutencao)
+            Assert.DoesNotContain("xyz98765", c.Html)
+            c.Post(button:=P & "lnkEnviar")
+            Assert.Contains("CodSucesso=A", c.Url)
+            Assert.Equal("xyz98765", New DESCrypt().Decrypt(New BllUsuarioManutencao().ObterDadosPorEmail(email).Senha, Nothing, Nothing))
 
             c.GetPage("/UsuarioManutencaos/Edit.aspx?CodUsuarioManutencao=" & u.CodUsuarioManutencao)
             Dim atualizar = Regex.Match(c.Html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)"">Update").Groups(1).Value

@@ -36,7 +36,8 @@ Namespace Global.BLL
             Return ""
         End Function
 
-        ' Stores the fields of a detached user on the stored user with the same key.
+        ' Stores the fields of a detached user on the stored user with the same key; with no password
+        ' (Nothing) the stored one stays.
         Public Function AlterarUsuario(ByVal usuario As UsuarioManutencao) As String
             Using db As New VOL.EvimailDataContext()
                 Dim guardado = db.UsuarioManutencaos.FirstOrDefault(Function(u) u.CodUsuarioManutencao = usuario.CodUsuarioManutencao)
@@ -44,7 +45,7 @@ Namespace Global.BLL
                 If EmailEmUso(db, usuario.EmailUsuario, usuario.CodUsuarioManutencao) Then Return MsgEmailEmUso
                 guardado.NomeUsuario = usuario.NomeUsuario
                 guardado.EmailUsuario = usuario.EmailUsuario
-                guardado.Senha = usuario.Senha
+                If usuario.Senha IsNot Nothing Then guardado.Senha = usuario.Senha
                 guardado.IndAtivo = usuario.IndAtivo
                 db.SubmitChanges()
             End Using

@@ -20,8 +20,8 @@ Public Class UsuarioRecurso
             Dim BllUsuario As New BLL.BllUsuarioManutencao
             Dim objUsuario As New VOL.EvimailContext.UsuarioManutencao
             Try
-                ' CInt throws when CodUsuarioManutencao is missing or not numeric; the catch below
-                ' only logs it and shows lblErro.
+                ' CInt throws when CodUsuarioManutencao is not numeric, and a missing one (0) finds
+                ' no user; the catch below only logs it and shows lblErro.
                 objUsuario = BllUsuario.ObterDetalhesUsuario(CInt(Request.Item("CodUsuarioManutencao")))
                 CarregarListaRecursosDisponiveis(CInt(Request.Item("CodUsuarioManutencao")))
                 CarregarListaRecursosUsuario(objUsuario)
@@ -34,7 +34,7 @@ Public Class UsuarioRecurso
             'OPERAÇÕES NA TELA
             '-----------------------
             Page.Title = "Evimail - Associar Permissões"
-            lblUsuarioPermissao.Text = objUsuario.NomeUsuario & "(" & objUsuario.EmailUsuario & ")"
+            If objUsuario IsNot Nothing Then lblUsuarioPermissao.Text = objUsuario.NomeUsuario & "(" & objUsuario.EmailUsuario & ")"
 
         End If
     End Sub

@@ -32,6 +32,7 @@
                 <asp:TextBox ID="txtConfirmaSenhaEdit" runat="server" TextMode="Password" MaxLength="20" />
                 <asp:RegularExpressionValidator ID="RegularExpressionValidator2" runat="server" ControlToValidate="txtConfirmaSenhaEdit" Display="Dynamic" ValidationExpression=".{6,20}" ErrorMessage="A senha deve ter de 6 a 20 caracteres." />
                 <asp:CompareValidator ID="CompareValidator1" runat="server" ControlToValidate="txtConfirmaSenhaEdit" ControlToCompare="txtSenhaEdit" Display="Dynamic" ErrorMessage="As senhas não conferem." />
+                <asp:CompareValidator ID="CompareValidator2" runat="server" ControlToValidate="txtSenhaEdit" ControlToCompare="txtConfirmaSenhaEdit" Display="Dynamic" ErrorMessage="As senhas não conferem." />
                 <asp:RequiredFieldValidator ID="RequiredFieldValidator5" runat="server" ControlToValidate="txtConfirmaSenhaEdit" Display="Dynamic" ErrorMessage="Confirme a senha." />
             </td>
         </tr>

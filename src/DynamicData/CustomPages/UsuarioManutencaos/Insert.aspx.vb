@@ -15,7 +15,7 @@ Partial Public Class Usuario
             If Request("CodUsuario") <> "" Then
                 lblAcao.Text = "A" 'A: administrar,  I: inserir
                 CarregarUsuario(CInt(Request("CodUsuario")))
-                lnkEnviar.Text = "Atualizar"
+                lnkEnviar.Text = IIf(lblAcao.Text = "A", "Atualizar", "Incluir")
                 Page.Title = "Evimail - Atualizar Usuarios"
             Else
                 lblAcao.Text = "I" 'A: administrar,  I: inserir
@@ -63,8 +63,9 @@ Partial Public Class Usuario
 
         txtNomeEdit.Text = objUsuario.NomeUsuario
         txtEmailEdit.Text = objUsuario.EmailUsuario
-        txtSenhaEdit.Attributes.Add("value", objDES.Decrypt(objUsuario.Senha, Nothing, Nothing))
-        txtConfirmaSenhaEdit.Attributes.Add("value", objDES.Decrypt(objUsuario.Senha, Nothing, Nothing))
+        ' The stored password is not sent to the page: left empty, the update keeps it.
+        RequiredFieldValidator4.Enabled = False
+        RequiredFieldValidator5.Enabled = False
 
         Session("indAtivo") = objUsuario.IndAtivo
         chkAtivo.Checked = objUsuario.IndAtivo
@@ -90,7 +91,7 @@ Partial Public Class Usuario
 
         objUsuario.IndAtivo = chkAtivo.Checked
         objUsuario.NomeUsuario = txtNomeEdit.Text
-        objUsuario.Senha = objDES.Encrypt(txtSenhaEdit.Text, Nothing, Nothing)
+        If acao = acao.cadastrar Or txtSenhaEdit.Text <> "" Then objUsuario.Senha = objDES.Encrypt(txtSenhaEdit.Text, Nothing, Nothing)
         objUsuario.EmailUsuario = txtEmailEdit.Text
     End Sub
 
