@@ -115,6 +115,22 @@ Public Class CustomPageTests
         End Using
     End Sub
 
+    ' Job 11: insert returns to the list and stamps DataAlteracao.
+    <Fact>
+    Public Sub Usuarios_InserirCarimbaADataDeAlteracao()
+        Dim c = SiteClient.Admin()
+        Dim login = "teste." & Guid.NewGuid().ToString("N").Substring(0, 8)
+        c.GetPage("/Usuarios/Insert.aspx")
+        Clicar(c, "Inserir", New Dictionary(Of String, String) From {{"__NomeUsuario$TextBox1", "Teste"}, {"__Login$TextBox1", login}})
+        Assert.EndsWith("/Usuarios/List.aspx", c.Url)
+        Using db As New EvimailDataContext()
+            Dim u = db.Usuarios.Single(Function(x) x.Login = login)
+            db.Usuarios.DeleteOnSubmit(u)
+            db.SubmitChanges()
+            Recente(u.DataAlteracao)
+        End Using
+    End Sub
+
     ' Job 11: in a browser the page's validators all take part in its client validation (each has its
     ' evaluationfunction), so Update posts.
     <Fact>
@@ -163,6 +179,26 @@ Public Class CustomPageTests
             db.TelefonesUsuarios.DeleteOnSubmit(t)
             db.SubmitChanges()
         End Using
+    End Sub
+
+    ' Job 12: an update the database refuses (the phone was deleted meanwhile) stays on the edit page.
+    <Fact>
+    Public Sub Telefones_EdicaoRecusadaFicaNaPagina()
+        Dim t As New VOL.EvimailContext.TelefonesUsuario With {.DDD = "31", .Telefone = "99990001", .DataInclusao = DateTime.Now, .DataAlteracao = DateTime.Now, .CodUsuario = 3}
+        Using db As New EvimailDataContext()
+            db.TelefonesUsuarios.InsertOnSubmit(t)
+            db.SubmitChanges()
+        End Using
+        Dim c = SiteClient.Admin()
+        c.GetPage("/TelefonesUsuarios/Edit.aspx?CodTelefoneUsuario=" & t.CodTelefoneUsuario)
+        Using db As New EvimailDataContext()
+            db.TelefonesUsuarios.DeleteAllOnSubmit(db.TelefonesUsuarios.Where(Function(x) x.CodTelefoneUsuario = t.CodTelefoneUsuario))
+            db.SubmitChanges()
+        End Using
+        Clicar(c, "Update", New Dictionary(Of String, String) From {{"__Telefone$TextBox1", "99991111"}})
+        Assert.Equal(HttpStatusCode.OK, c.Status)
+        Assert.EndsWith("/TelefonesUsuarios/Edit.aspx?CodTelefoneUsuario=" & t.CodTelefoneUsuario, c.Url)
+        Assert.Contains("value=""99991111""", c.Html)
     End Sub
 
     ' Job 12: a phone past the first row is deleted from its user's list (a postback of a list filtered by the query string).

@@ -2,6 +2,7 @@ Imports System.Text.RegularExpressions
 
 ''' <summary>Job 18 on the running site: DynamicFilterRepeater's filters narrowing the list pages of the seed.</summary>
 Public Class FilterTests
+    Implements IClassFixture(Of Banco)
 
     ' Data rows of the page's grid (the pager row and the empty-data row span the columns).
     Private Shared Function Linhas(c As SiteClient) As Integer
@@ -42,6 +43,23 @@ Public Class FilterTests
     <Fact> Public Sub DecimalRange_WithTheUpperBoundEmpty_KeepsFromTheLowerOn()
         ' Orders of 420.00 and 610.00.
         Assert.Equal(2, Filtrar("/Pedidos/List.aspx", "ValorTotal$tbMin", "400"))
+    End Sub
+
+    <Fact> Public Sub DateTimeRange_WithTheEndDateEmpty_KeepsFromTheStartOn()
+        ' Orders of 12 to 15 February and one dated next year.
+        Dim p As New VOL.EvimailContext.Pedido With {.DataPedido = Today.AddYears(1), .QuantidadeItens = 1, .ValorTotal = 10D, .Situacao = "Aberto", .CodUsuario = 1}
+        Using db As New VOL.EvimailDataContext()
+            db.Pedidos.InsertOnSubmit(p)
+            db.SubmitChanges()
+        End Using
+        Try
+            Assert.Equal(5, Filtrar("/Pedidos/List.aspx", "DataPedido$DataIni", "2026-02-12"))
+        Finally
+            Using db As New VOL.EvimailDataContext()
+                db.Pedidos.DeleteAllOnSubmit(db.Pedidos.Where(Function(x) x.CodPedido = p.CodPedido))
+                db.SubmitChanges()
+            End Using
+        End Try
     End Sub
 
     <Fact> Public Sub ForeignKeyMultiSelect_KeepsTheRowsOfAnyPickedParent()

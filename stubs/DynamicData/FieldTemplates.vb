@@ -113,6 +113,8 @@ Namespace DynamicDataMono
                     rv.MaximumValue = Convert.ToString(a.Maximum, System.Globalization.CultureInfo.CurrentCulture)
                     validator.ErrorMessage = a.FormatErrorMessage(column.DisplayName)
                 End If
+            ElseIf TypeOf validator Is CompareValidator Then
+                validator.ErrorMessage = "O campo " & column.DisplayName & " não aceita o valor informado."
             ElseIf TypeOf validator Is System.Web.DynamicData.DynamicValidator Then
                 DirectCast(validator, System.Web.DynamicData.DynamicValidator).Column = column
             End If

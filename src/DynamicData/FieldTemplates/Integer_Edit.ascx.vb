@@ -14,6 +14,7 @@ Partial Public Class Integer_EditField
         TextBox1.ToolTip = Column.Description
 
         SetUpValidator(RequiredFieldValidator1)
+        SetUpValidator(CompareValidator1)
         SetUpValidator(RegularExpressionValidator1)
         SetUpValidator(RangeValidator1)
         SetUpValidator(DynamicValidator1)

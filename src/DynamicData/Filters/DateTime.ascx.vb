@@ -13,7 +13,9 @@ Public Class DateTime
 
     Public Overrides Property Value() As String
         Get
-            ' With no day picked, the Calendar reports DateTime.MinValue, so this is never empty.
+            ' With no day picked, the Calendar reports DateTime.MinValue: the value is empty and
+            ' filters nothing.
+            If Calendar1.SelectedDate = System.DateTime.MinValue Then Return ""
             Return Calendar1.SelectedDate.ToString()
         End Get
         Set(ByVal value As String)

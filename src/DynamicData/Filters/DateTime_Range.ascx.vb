@@ -14,15 +14,16 @@ Public Class DateTime_Range
     Public Overrides Property MaxValue() As String
         Get
             ' Adding the last second of the day makes the end date inclusive. "10/05/2014" matches
-            ' records up to 23:59:59 that day.
+            ' records up to 23:59:59 that day. An empty box leaves the range open.
+            If Me.DataFim.Text = "" Then Return ""
             Return Me.DataFim.Text + " 23:59:59"
         End Get
         Set(ByVal value As String)
             Dim parsedDate As System.DateTime
-            ' Only text that parses as a date replaces the box. Anything else leaves its previous
-            ' text.
+            ' Only text that parses as a date replaces the box, with its day alone (the getter adds
+            ' the time). Anything else leaves its previous text.
             If System.DateTime.TryParse(value, parsedDate) Then
-                Me.DataFim.Text = CStr(parsedDate)
+                Me.DataFim.Text = CStr(parsedDate.Date)
             End If
         End Set
     End Property

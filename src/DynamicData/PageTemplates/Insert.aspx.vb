@@ -56,7 +56,7 @@ Partial Class Insert
         Dim conectorParam As String = ""
 
         For Each key In queryNV.AllKeys
-            parametros = parametros & conectorParam & key & "=" & queryNV(key)
+            parametros = parametros & conectorParam & key & "=" & HttpUtility.UrlEncode(queryNV(key))
             conectorParam = "&"
         Next
 

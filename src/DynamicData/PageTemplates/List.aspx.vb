@@ -34,8 +34,8 @@ Partial Public Class List
             ' Filter the grid by the query string values and pass them on to the insert page
             Dim queryString As NameValueCollection = Page.Request.QueryString
             For Each chave As String In queryString.AllKeys
-                GridDataSource.WhereParameters.Add(chave, table.GetColumn(chave).TypeCode, queryString(chave))
-                filtro = filtro & separador & chave & "=" & queryString(chave)
+                If chave IsNot Nothing AndAlso table.TryGetColumn(chave, Nothing) Then GridDataSource.WhereParameters.Add(chave, table.GetColumn(chave).TypeCode, queryString(chave))
+                filtro = filtro & separador & chave & "=" & HttpUtility.UrlEncode(queryString(chave))
                 separador = "&"
             Next
 

@@ -39,9 +39,9 @@ Partial Class ListEmailDestinatarios
 
             For i As Integer = 0 To keys.Length - 1
                 Dim key As [String] = keys(i)
-                ' Every query-string key must be a column name of the table, or GetColumn fails.
-                GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, qs(key))
-                strQueryString = strQueryString + key + "=" + qs(key) + strPostback
+                ' A query-string key that is no column name of the table filters nothing.
+                If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, qs(key))
+                strQueryString = strQueryString + key + "=" + HttpUtility.UrlEncode(qs(key)) + strPostback
                 strPostback = "&"
             Next
 

@@ -36,10 +36,10 @@ Partial Public Class ListPedidos
             Dim requestQueryString As New Collections.Specialized.NameValueCollection()
             With Page.Request.QueryString
                 For Each key As String In .AllKeys
-                    ' Each query-string key must name a column of this table; that column's type
-                    ' code types the value.
-                    GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, .Item(key))
-                    s += key & "=" & .Item(key) & e1
+                    ' A query-string key that names a column of this table filters by it, typed by
+                    ' that column's type code; any other is skipped.
+                    If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, .Item(key))
+                    s += key & "=" & HttpUtility.UrlEncode(.Item(key)) & e1
                     e1 = "&"
                 Next
             End With

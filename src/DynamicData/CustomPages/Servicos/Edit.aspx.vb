@@ -91,10 +91,13 @@ Public Class servicoEdit
             End If
         Else
             ' If "IX_Usuarios" is absent, IndexOf gives -1 and the prefix has length 10 (-1 + 11),
-            ' so nothing matches and the page stays on the error.
+            ' so nothing matches and the page stays in edit mode with what was typed.
             If e.Exception.Message.Substring(0, e.Exception.Message.IndexOf("IX_Usuarios") + "IX_Usuarios".Length) = "Cannot insert duplicate key row in object 'dbo.Usuarios' with unique index 'IX_Usuarios" Then
                 Session("usuarioExistente") = "1"
                 Response.Redirect(table.ListActionPath)
+            Else
+                e.ExceptionHandled = True
+                e.KeepInEditMode = True
             End If
         End If
     End Sub

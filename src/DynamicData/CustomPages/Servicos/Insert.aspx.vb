@@ -112,9 +112,9 @@ Partial Public Class ServicoInsert
 
         For Each param As String In Parametros.AllKeys
             Dim NomeParametro As String = param
-            ' Pairs are joined unencoded. For example, keys a=1 and b=2 give "a=1&b=2". An empty
-            ' query gives "", so callers redirect without a "?".
-            CaracterI = CaracterI + CaracterC + NomeParametro + "=" + Parametros.Item(param)
+            ' Values are URL-encoded and the pairs joined. For example, keys a=1 and b=2 give
+            ' "a=1&b=2". An empty query gives "", so callers redirect without a "?".
+            CaracterI = CaracterI + CaracterC + NomeParametro + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
             CaracterC = "&"
         Next
 

@@ -47,9 +47,9 @@ Partial Public Class Servico
                 Dim NomeParametro As String = param
                 ' Each query key is looked up as a column to get its type, then added as a where
                 ' parameter with the query value.
-                GridDataSource.WhereParameters.Add(param, table.GetColumn(param).TypeCode, Parametros.Item(param))
+                If param IsNot Nothing AndAlso table.TryGetColumn(param, Nothing) Then GridDataSource.WhereParameters.Add(param, table.GetColumn(param).TypeCode, Parametros.Item(param))
 
-                CaracterI = CaracterI + CaracterC + NomeParametro + "=" + Parametros.Item(param)
+                CaracterI = CaracterI + CaracterC + NomeParametro + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
                 CaracterC = "&"
             Next
 

@@ -87,7 +87,7 @@ Partial Public Class TelefoneUsuarioInsert
         Dim s As String = ""
 
         For Each key As String In route_tail.AllKeys
-            parametros = parametros & s & key & "=" & route_tail(key)
+            parametros = parametros & s & key & "=" & HttpUtility.UrlEncode(route_tail(key))
             s = "&"
         Next
 

@@ -45,8 +45,8 @@ Partial Public Class TelefonesUsuarioList
             Dim route_tail As System.Collections.Specialized.NameValueCollection = Me.Page.Request.QueryString
 
             For Each key As String In route_tail.AllKeys
-                GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, route_tail(key))
-                parametros = parametros & strCharacters & key & "=" & route_tail(key)
+                If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, route_tail(key))
+                parametros = parametros & strCharacters & key & "=" & HttpUtility.UrlEncode(route_tail(key))
                 strCharacters = "&"
             Next
             'Carregando variáveis na session

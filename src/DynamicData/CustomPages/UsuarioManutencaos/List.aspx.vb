@@ -39,10 +39,10 @@ Partial Class ListUsuarioManutencaos
 
                 ' Loop each QueryString to set parameter
                 If qs(parameter) <> "I" And parameter <> "CodSucesso" Then  'Necessario somente nas tabelas de relação ( uma para muitos e a Tabela secundaria entra no modo de insert sozinha)
-                    ' Every other key must be a column name of this table, since its type comes
-                    ' from GetColumn.
-                    GridDataSource.WhereParameters.Add(parameter, table.GetColumn(parameter).TypeCode, qs(parameter))
-                    Url = Url + Amper + parameter + "=" + qs(parameter)
+                    ' Every other key that names a column of this table filters by it, typed by
+                    ' GetColumn.
+                    If parameter IsNot Nothing AndAlso table.TryGetColumn(parameter, Nothing) Then GridDataSource.WhereParameters.Add(parameter, table.GetColumn(parameter).TypeCode, qs(parameter))
+                    Url = Url + Amper + parameter + "=" + HttpUtility.UrlEncode(qs(parameter))
                     Amper = "&"
                 End If
             Next

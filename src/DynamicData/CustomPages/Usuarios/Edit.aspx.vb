@@ -85,6 +85,9 @@ Partial Class UsuarioEdit
             If e.Exception.Message.Substring(0, e.Exception.Message.IndexOf("IX_Usuarios") + "IX_Usuarios".Length) = "Cannot insert duplicate key row in object 'dbo.Usuarios' with unique index 'IX_Usuarios" Then
                 Session("usuarioExistente") = "1"
                 Response.Redirect(table.ListActionPath)
+            Else
+                e.ExceptionHandled = True
+                e.KeepInEditMode = True
             End If
         End If
     End Sub

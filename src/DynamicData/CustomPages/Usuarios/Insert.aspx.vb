@@ -38,6 +38,11 @@ Partial Class UsuarioInsert
         End If
     End Sub
 
+    ' This page only inserts: the insert stamps the change date (the hidden fourth row).
+    Private Sub DetailsView1_ItemInserting(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DetailsViewInsertEventArgs) Handles DetailsView1.ItemInserting
+        If table.EntityType.Name.ToLower = "usuario" Then e.Values(3) = DateTime.Now
+    End Sub
+
     Private Function ValidarDataAlteracao(ByVal NomeTabela As String, ByVal e As DetailsViewUpdateEventArgs) As Boolean
         Select Case NomeTabela.ToLower
             Case "usuario" : Return ValidarData(e)
@@ -88,7 +93,7 @@ Partial Class UsuarioInsert
         ' Separate the QueryString content and put in string
         Dim parameters As String() = qs.AllKeys
         For Each parameter As String In parameters
-            Url = Url + Amper + parameter + "=" + qs(parameter)
+            Url = Url + Amper + parameter + "=" + HttpUtility.UrlEncode(qs(parameter))
             Amper = "&"
         Next
 

@@ -41,11 +41,11 @@ Partial Class UsuarioList
             GridView1.Sort("DataAlteracao", SortDirection.Descending)
             Dim parametros As Specialized.NameValueCollection = Page.Request.QueryString
             For Each key As String In parametros.AllKeys
-                ' Every query-string key must be a column name of this table, since its type comes
-                ' from that column.
-                CType(GridDataSource, Web.UI.WebControls.LinqDataSource).WhereParameters.Add(key, table.GetColumn(key).TypeCode, parametros(key))
+                ' A query-string key that names a column of this table filters by it, typed by
+                ' that column; any other is skipped.
+                If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then CType(GridDataSource, Web.UI.WebControls.LinqDataSource).WhereParameters.Add(key, table.GetColumn(key).TypeCode, parametros(key))
 
-                where &= and_ & key & "=" & parametros(key)
+                where &= and_ & key & "=" & HttpUtility.UrlEncode(parametros(key))
                 and_ = "&"
             Next
             ' For ?Perfil=2&Ativo=1 the link gets "?Perfil=2&Ativo=1". With no query string, only
