@@ -18,6 +18,16 @@ Public Class CustomPageTests
         Return c.Post(campos, eventTarget:=m.Groups(1).Value, eventArgument:=m.Groups(2).Value)
     End Function
 
+    ''' <summary>A phone of user 3, stored.</summary>
+    Private Shared Function NovoTelefone(numero As String) As VOL.EvimailContext.TelefonesUsuario
+        Dim t As New VOL.EvimailContext.TelefonesUsuario With {.DDD = "31", .Telefone = numero, .DataInclusao = DateTime.Now, .DataAlteracao = DateTime.Now, .CodUsuario = 3}
+        Using db As New EvimailDataContext()
+            db.TelefonesUsuarios.InsertOnSubmit(t)
+            db.SubmitChanges()
+        End Using
+        Return t
+    End Function
+
     Private Shared Sub Recente(d As DateTime?)
         Assert.InRange(d.Value, DateTime.Now.AddMinutes(-5), DateTime.Now.AddMinutes(1))
     End Sub
@@ -184,11 +194,7 @@ Public Class CustomPageTests
     ' Job 12: an update the database refuses (the phone was deleted meanwhile) stays on the edit page.
     <Fact>
     Public Sub Telefones_EdicaoRecusadaFicaNaPagina()
-        Dim t As New VOL.EvimailContext.TelefonesUsuario With {.DDD = "31", .Telefone = "99990001", .DataInclusao = DateTime.Now, .DataAlteracao = DateTime.Now, .CodUsuario = 3}
-        Using db As New EvimailDataContext()
-            db.TelefonesUsuarios.InsertOnSubmit(t)
-            db.SubmitChanges()
-        End Using
+        Dim t = NovoTelefone("99990001")
         Dim c = SiteClient.Admin()
         c.GetPage("/TelefonesUsuarios/Edit.aspx?CodTelefoneUsuario=" & t.CodTelefoneUsuario)
         Using db As New EvimailDataContext()
@@ -204,11 +210,7 @@ Public Class CustomPageTests
     ' Job 12: a phone past the first row is deleted from its user's list (a postback of a list filtered by the query string).
     <Fact>
     Public Sub Telefones_ExcluiAlemDaPrimeiraLinha()
-        Dim t As New VOL.EvimailContext.TelefonesUsuario With {.DDD = "31", .Telefone = "99990000", .DataInclusao = DateTime.Now, .DataAlteracao = DateTime.Now, .CodUsuario = 3}
-        Using db As New EvimailDataContext()
-            db.TelefonesUsuarios.InsertOnSubmit(t)
-            db.SubmitChanges()
-        End Using
+        Dim t = NovoTelefone("99990000")
         Dim c = SiteClient.Admin()
         Dim html = WebUtility.HtmlDecode(c.GetPage("/TelefonesUsuarios/List.aspx?CodUsuario=3"))
         Dim linha = Regex.Split(html, "<tr>").First(Function(l) l.Contains("CodTelefoneUsuario=" & t.CodTelefoneUsuario & """"))

@@ -59,8 +59,6 @@ Partial Public Class Usuario
     ' Preeche Formulário Para Atualização
     '=============================================================================
     Private Sub CarregarFormulario(ByVal objUsuario As UsuarioManutencao)
-        Dim objDES As New Marlin.Criptografia.Marlin.DESCrypt
-
         txtNomeEdit.Text = objUsuario.NomeUsuario
         txtEmailEdit.Text = objUsuario.EmailUsuario
         ' The stored password is not sent to the page: left empty, the update keeps it.
