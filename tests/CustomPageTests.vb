@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Text.RegularExpressions
 Imports VOL
 
-''' <summary>Custom list / insert / edit pages (jobs 10 to 15) on the running site.</summary>
+''' <summary>Custom list / insert / edit pages on the running site.</summary>
 Public Class CustomPageTests
     Implements IClassFixture(Of Banco)
 
@@ -32,7 +32,7 @@ Public Class CustomPageTests
         Assert.InRange(d.Value, DateTime.Now.AddMinutes(-5), DateTime.Now.AddMinutes(1))
     End Sub
 
-    ' Job 10: sorted by DataAlteracao (newest first), no delete, column 6 (DataAlteracao) not shown.
+    ' Sorted by DataAlteracao (newest first), no delete, column 6 (DataAlteracao) not shown.
     <Fact>
     Public Sub Servicos_ListaOrdenadaSemExcluir()
         Dim c = SiteClient.Admin()
@@ -48,7 +48,7 @@ Public Class CustomPageTests
         Assert.DoesNotContain("Sort$DataAlteracao", WebUtility.HtmlDecode(html))
     End Sub
 
-    ' Job 10: insert stamps both dates, edit stamps DataAlteracao only; both return to the list.
+    ' Insert stamps both dates, edit stamps DataAlteracao only; both return to the list.
     <Fact>
     Public Sub Servicos_InserirEEditarCarimbamAsDatas()
         Dim c = SiteClient.Admin()
@@ -75,7 +75,7 @@ Public Class CustomPageTests
         End Using
     End Sub
 
-    ' Job 10: Cancel on insert returns to the list with the page's query string.
+    ' Cancel on insert returns to the list with the page's query string.
     <Fact>
     Public Sub Servicos_CancelarMantemAQueryString()
         Dim c = SiteClient.Admin()
@@ -84,7 +84,7 @@ Public Class CustomPageTests
         Assert.EndsWith("/Servicos/List.aspx?IndAtivo=true", c.Url)
     End Sub
 
-    ' Job 11: a login already taken by another user sends the edit back to the list with the notice.
+    ' A login already taken by another user sends the edit back to the list with the notice.
     <Fact>
     Public Sub Usuarios_LoginDuplicadoVoltaParaListaComAviso()
         Dim c = SiteClient.Admin()
@@ -103,7 +103,7 @@ Public Class CustomPageTests
         End Using
     End Sub
 
-    ' Job 11: a date the column can't take is refused by the field's DynamicValidator: the page stays with the
+    ' A date the column can't take is refused by the field's DynamicValidator: the page stays with the
     ' message and nothing of the row is saved.
     <Fact>
     Public Sub Usuarios_DataInvalidaFicaNaPaginaComAMensagem()
@@ -125,7 +125,7 @@ Public Class CustomPageTests
         End Using
     End Sub
 
-    ' Job 11: insert returns to the list and stamps DataAlteracao.
+    ' Insert returns to the list and stamps DataAlteracao.
     <Fact>
     Public Sub Usuarios_InserirCarimbaADataDeAlteracao()
         Dim c = SiteClient.Admin()
@@ -141,7 +141,7 @@ Public Class CustomPageTests
         End Using
     End Sub
 
-    ' Job 11: in a browser the page's validators all take part in its client validation (each has its
+    ' In a browser the page's validators all take part in its client validation (each has its
     ' evaluationfunction), so Update posts.
     <Fact>
     Public Sub Usuarios_EdicaoValidadoresDoClienteTemFuncao()
@@ -153,7 +153,7 @@ Public Class CustomPageTests
         Assert.All(ids, Sub(id) Assert.Contains(id & ".evaluationfunction = ", c.Html))
     End Sub
 
-    ' Job 12: the user's phones only, without the columns ListDataSource leaves out; delete past the first row only.
+    ' The user's phones only, without the columns ListDataSource leaves out; delete past the first row only.
     <Fact>
     Public Sub Telefones_ListaDoUsuarioSemAsColunasRetiradas()
         Dim c = SiteClient.Admin()
@@ -174,7 +174,7 @@ Public Class CustomPageTests
         Assert.All(linhas.Skip(1), Sub(l) Assert.Contains("DeleteLinkButton", l))
     End Sub
 
-    ' Job 12: insert takes the user from the query string, stamps both dates and returns to that user's list.
+    ' Insert takes the user from the query string, stamps both dates and returns to that user's list.
     <Fact>
     Public Sub Telefones_InserirDefineUsuarioEDatas()
         Dim c = SiteClient.Admin()
@@ -191,7 +191,7 @@ Public Class CustomPageTests
         End Using
     End Sub
 
-    ' Job 12: an update the database refuses (the phone was deleted meanwhile) stays on the edit page.
+    ' An update the database refuses (the phone was deleted meanwhile) stays on the edit page.
     <Fact>
     Public Sub Telefones_EdicaoRecusadaFicaNaPagina()
         Dim t = NovoTelefone("99990001")
@@ -207,7 +207,7 @@ Public Class CustomPageTests
         Assert.Contains("value=""99991111""", c.Html)
     End Sub
 
-    ' Job 12: a phone past the first row is deleted from its user's list (a postback of a list filtered by the query string).
+    ' A phone past the first row is deleted from its user's list (a postback of a list filtered by the query string).
     <Fact>
     Public Sub Telefones_ExcluiAlemDaPrimeiraLinha()
         Dim t = NovoTelefone("99990000")
@@ -225,7 +225,7 @@ Public Class CustomPageTests
         End Using
     End Sub
 
-    ' Jobs 13 and 14: each child list shows the rows of the key in its query string, and only those.
+    ' Each child list shows the rows of the key in its query string, and only those.
     <Theory>
     <InlineData("/EnderecosUsuarios/List.aspx?CodUsuario=1", "CodEnderecoUsuario")>
     <InlineData("/UsuarioEmails/List.aspx?CodUsuario=1", "CodUsuarioEmail")>
@@ -246,7 +246,7 @@ Public Class CustomPageTests
         End Using
     End Sub
 
-    ' Job 13: addresses show no delete.
+    ' Addresses show no delete.
     <Fact>
     Public Sub Enderecos_SemExcluir()
         Dim c = SiteClient.Admin()
@@ -255,7 +255,7 @@ Public Class CustomPageTests
         Assert.DoesNotContain("DeleteLinkButton", html)
     End Sub
 
-    ' Job 14: the e-mails list shows the first page of e-mails.
+    ' The e-mails list shows the first page of e-mails.
     <Fact>
     Public Sub Emails_Lista()
         Dim c = SiteClient.Admin()
@@ -265,7 +265,7 @@ Public Class CustomPageTests
         End Using
     End Sub
 
-    ' Job 15: orders newest first, without the edit column; on a Pedidos edit the integer and decimal boxes are disabled.
+    ' Orders newest first, without the edit column; on a Pedidos edit the integer and decimal boxes are disabled.
     <Fact>
     Public Sub Pedidos_MaisRecentesPrimeiroEEdicaoBloqueada()
         Dim c = SiteClient.Admin()

@@ -5,7 +5,7 @@ Imports VOL
 Imports E = VOL.EvimailContext
 
 ''' <summary>
-''' The queries the jobs rest on, through LINQ to SQL on the SQL Server stand-in (web.config's provider),
+''' The queries the pages rest on, through LINQ to SQL on the SQL Server stand-in (web.config's provider),
 ''' on the site's database. Rows a test writes are its own and are removed again. (E.: the site has page
 ''' classes named Servico and Usuario.)
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports VOL.EvimailContext
 
-''' <summary>Jobs 16, 17 and 19 on the running site: the Dynamic Data page templates (List, Details, Edit,
+''' <summary>On the running site: the Dynamic Data page templates (List, Details, Edit,
 ''' Insert, ListDetails) and the field templates, on tables that have no custom page for them.</summary>
 Public Class DynamicDataTests
     Implements IClassFixture(Of Banco)
@@ -54,7 +54,7 @@ Public Class DynamicDataTests
         End Using
     End Function
 
-    ' ---------- job 16: the page templates ----------
+    ' ---------- the page templates ----------
     <Fact> Public Sub List_PagesAndSorts()
         Try
             NovasManutencoes(4)
@@ -144,7 +144,7 @@ Public Class DynamicDataTests
         End Try
     End Sub
 
-    ' ---------- job 17: ListDetails, its filters and the selected row ----------
+    ' ---------- ListDetails, its filters and the selected row ----------
     <Fact> Public Sub ListDetails_FilterNarrowsTheGridAndSelectShowsTheRow()
         Dim deAna = New VOL.EvimailDataContext().Pedidos.Where(Function(x) x.CodUsuario = 1).OrderBy(Function(x) x.CodPedido).ToList()
         Dim c = SiteClient.Admin()
@@ -161,7 +161,7 @@ Public Class DynamicDataTests
         Assert.Contains(">" & deAna(1).Situacao & "<", detalhe.Replace(vbLf, ""))
     End Sub
 
-    ' ---------- job 19: field templates ----------
+    ' ---------- field templates ----------
     <Fact> Public Sub FieldTemplates_ShowEachType()
         Try
             Dim ped = NovoPedido()

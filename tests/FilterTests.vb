@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>Job 18 on the running site: DynamicFilterRepeater's filters narrowing the list pages of the seed.</summary>
+''' <summary>On the running site: DynamicFilterRepeater's filters narrowing the list pages of the seed.</summary>
 Public Class FilterTests
     Implements IClassFixture(Of Banco)
 

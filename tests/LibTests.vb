@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Marlin.Criptografia.Marlin
 
-''' <summary>The outside libraries' stand-ins the sign-in rests on, and util's helpers (job 20).</summary>
+''' <summary>The outside libraries' stand-ins the sign-in rests on, and util's helpers.</summary>
 Public Class LibTests
     Implements IClassFixture(Of Banco)
 

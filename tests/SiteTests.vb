@@ -4,7 +4,7 @@ Imports BLL
 Imports VOL.EvimailContext
 Imports Marlin.Criptografia.Marlin
 
-''' <summary>Jobs 1 to 9 on the running site: sign-in, password recovery, sign-out, menu and access, home,
+''' <summary>On the running site: sign-in, password recovery, sign-out, menu and access, home,
 ''' own password, maintenance users, permissions, parameters.</summary>
 Public Class SiteTests
     Implements IClassFixture(Of Banco)
@@ -40,7 +40,7 @@ Public Class SiteTests
         Return Regex.Matches(sel, "<option[^>]*>([^<]*)</option>").Cast(Of Match).Select(Function(m) Net.WebUtility.HtmlDecode(m.Groups(1).Value)).ToList()
     End Function
 
-    ' ---------- job 1: sign in ----------
+    ' ---------- sign in ----------
     <Fact> Public Sub Login_EntersOrSaysWhyNot()
         Dim c = SiteClient.Admin()
         Assert.EndsWith("/Default.aspx", c.Url)
@@ -69,7 +69,7 @@ Public Class SiteTests
         Assert.Contains("/login.aspx?ReturnUrl=", c.Url)
     End Sub
 
-    ' ---------- job 2: recover the password ----------
+    ' ---------- recover the password ----------
     Private Shared Function Lembrar(email As String) As SiteClient
         Dim c As New SiteClient()
         c.GetPage("/lembra-senha.aspx")
@@ -122,7 +122,7 @@ Public Class SiteTests
         Assert.Equal("Não foi possível recuperar a senha com o email enviado.", Alerta(c))
     End Sub
 
-    ' ---------- job 3: sign out ----------
+    ' ---------- sign out ----------
     <Fact> Public Sub Logout_EndsTheSession()
         Dim c = SiteClient.Admin()
         c.Post(eventTarget:="ctl00$lnkLogout")
@@ -131,7 +131,7 @@ Public Class SiteTests
         Assert.Contains("/login.aspx?ReturnUrl=", c.Url)
     End Sub
 
-    ' ---------- job 4: menu and access ----------
+    ' ---------- menu and access ----------
     <Fact> Public Sub Menu_ListsTheUsersPermissionsByNameAndChecksAccess()
         Dim xls = Path.Combine(Directory.GetParent(Banco.Pasta.TrimEnd("/"c)).FullName, "xls", "comentarios.xls")
         Dim existia = File.Exists(xls)
@@ -164,7 +164,7 @@ Public Class SiteTests
         End Try
     End Sub
 
-    ' ---------- job 5: home ----------
+    ' ---------- home ----------
     <Fact> Public Sub Default_ShowsInsideTheMasterPage()
         Dim c = SiteClient.Admin()
         c.GetPage("/Default.aspx")
@@ -176,7 +176,7 @@ Public Class SiteTests
         Assert.Contains("href=""/Pedidos/List.aspx"">Pedidos</a>", Regex.Match(c.Html, "id=""ctl00_ContentPlaceHolder1_Menu1"".*?</table>", RegexOptions.Singleline).Value)
     End Sub
 
-    ' ---------- job 6: change own password ----------
+    ' ---------- change own password ----------
     <Fact> Public Sub AlterarSenha_TheNextSignInNeedsTheNewPassword()
         Dim u = NovoUsuario()
         Try
@@ -193,7 +193,7 @@ Public Class SiteTests
         End Try
     End Sub
 
-    ' ---------- job 7: maintenance users ----------
+    ' ---------- maintenance users ----------
     <Fact> Public Sub UsuarioManutencao_InsertUpdateAndBllError()
         Dim email = Guid.NewGuid().ToString("N") & "@teste.example"
         Try
@@ -241,7 +241,7 @@ Public Class SiteTests
         End Try
     End Sub
 
-    ' ---------- job 8: permissions ----------
+    ' ---------- permissions ----------
     <Fact> Public Sub Permissao_GrantThenRevoke()
         Dim u = NovoUsuario()
         Try
@@ -264,7 +264,7 @@ Public Class SiteTests
         End Try
     End Sub
 
-    ' ---------- job 9: parameters ----------
+    ' ---------- parameters ----------
     <Fact> Public Sub Parametro_ListSortsByAHeaderBothWays()
         Dim c = SiteClient.Admin()
         c.GetPage("/Parametros/List.aspx")

@@ -2,8 +2,7 @@ Imports System.Data.Linq
 Imports System.Data.Linq.Mapping
 
 ' Entities of EvimailDataContext, attribute-mapped. Property order is column order (Dynamic Data's), which
-' the pages index by position (shared/DESIGN.md, "Data"). Key columns of a parent's association come
-' before the association.
+' the pages index by position. Key columns of a parent's association come before the association.
 
 Namespace Global.VOL.EvimailContext
 
