@@ -43,7 +43,7 @@ Partial Class UsuarioList
             For Each key As String In parametros.AllKeys
                 ' A query-string key that names a column of this table filters by it, typed by
                 ' that column; any other is skipped.
-                If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then CType(GridDataSource, Web.UI.WebControls.LinqDataSource).WhereParameters.Add(key, table.GetColumn(key).TypeCode, parametros(key))
+                If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, parametros(key))
 
                 where &= and_ & key & "=" & HttpUtility.UrlEncode(parametros(key))
                 and_ = "&"
