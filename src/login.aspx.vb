@@ -38,7 +38,6 @@ Partial Public Class login
     Private Sub EfetuarLogin()
         Dim objUsuario As Marlin.Login.Usuario = New Marlin.Login.Usuario
         Dim objRetiraInjection As RemoveSqlInjection = New RemoveSqlInjection
-        Dim objDESCrypt As DESCrypt = New DESCrypt
         Dim objUsuarioManutencao As VOL.EvimailContext.UsuarioManutencao = New VOL.EvimailContext.UsuarioManutencao
         Try
             objUsuario.CampoLogin = "EmailUsuario"
@@ -75,7 +74,6 @@ Partial Public Class login
     End Sub
 
     Private Function CarregarUsuario(ByVal Identificacao As String) As VOL.EvimailContext.UsuarioManutencao
-        Dim objUtil As util = New util
         Dim objUsuarioManutencao As VOL.EvimailContext.UsuarioManutencao = New VOL.EvimailContext.UsuarioManutencao
         objUsuarioManutencao = util.ObterDadosUsuarioLogado(Identificacao)
 

@@ -22,9 +22,6 @@ Partial Class ListEmailDestinatarios
         table = GridDataSource.GetTable()
         Title = table.DisplayName
 
-        Dim strPostback As String = ""
-        Dim strQueryString As String = ""
-
         ' Column 0 is taken as the action column; read-only tables must not offer it.
         If table.IsReadOnly Then
             GridView1.Columns(0).Visible = False
@@ -32,8 +29,6 @@ Partial Class ListEmailDestinatarios
 
         ' Pega as informações da QueryString filtra pelo campo da pesquisa avançada se tiver dados no QueryString
         If Not (Page.IsPostBack) Then
-            Dim selectedValues As New NameValueCollection()
-
             Dim qs As NameValueCollection = Page.Request.QueryString
             Dim keys As String() = qs.AllKeys
 
@@ -41,8 +36,6 @@ Partial Class ListEmailDestinatarios
                 Dim key As [String] = keys(i)
                 ' A query-string key that is no column name of the table filters nothing.
                 If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, qs(key))
-                strQueryString = strQueryString + key + "=" + HttpUtility.UrlEncode(qs(key)) + strPostback
-                strPostback = "&"
             Next
 
             Dim columns As List(Of MetaColumn) = DynamicFilterRepeater1.GetFilters

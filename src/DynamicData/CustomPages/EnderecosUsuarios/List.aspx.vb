@@ -32,7 +32,6 @@ Partial Public Class EnderecoUsuarioList
         InsertHyperLink.Visible = False
 
         If Not Page.IsPostBack Then
-            Dim oCollection As NameValueCollection = New NameValueCollection
             Dim oNvc As NameValueCollection = Page.Request.QueryString
 
             Dim lsKeys As String() = oNvc.AllKeys

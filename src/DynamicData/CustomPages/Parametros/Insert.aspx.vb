@@ -60,8 +60,6 @@ Partial Public Class ParametroEdit
     End Sub
 
     Private Sub CarregarFormulario(ByVal oParametro As VOL.EvimailContext.Parametro)
-        Dim oDec As New Marlin.Criptografia.Marlin.DESCrypt
-
         txtNomeParametro.Text = oParametro.NomeParametro
         txtValorParametro.Text = oParametro.ValorParametro
 

@@ -32,18 +32,6 @@ Partial Public Class ParametroList
 
         ' Runs only on the first request, not on postbacks.
         If Not Page.IsPostBack Then
-            Dim oCollection As NameValueCollection = New NameValueCollection
-            Dim oNvc As NameValueCollection = Page.Request.QueryString
-
-            Dim lsKeys As String() = oNvc.AllKeys
-            Dim lsRouteParam As String = ""
-            Dim lsAux As String = ""
-            For x As Integer = 0 To lsKeys.Length - 1
-                Dim lsColuna As String = lsKeys(x)
-                lsRouteParam &= lsColuna & "=" & oNvc(lsColuna) & lsAux
-                lsAux = "&"
-            Next
-
             CarregarSessions()
 
 

@@ -21,9 +21,6 @@ Partial Public Class ListPedidoItens
         table = GridDataSource.GetTable()
         Title = table.DisplayName
 
-        Dim s As String = ""
-        Dim e1 As String = ""
-
         ' Checked on every request, postbacks included.
         If table.IsReadOnly Then
             Me.GridView1.Columns(0).Visible = False
@@ -31,14 +28,11 @@ Partial Public Class ListPedidoItens
 
         If Not Page.IsPostBack Then
 
-            Dim requestQueryString As New Collections.Specialized.NameValueCollection()
             With Page.Request.QueryString
                 For Each key As String In .AllKeys
                     ' A query-string key that names a column of this table filters by it, typed by
                     ' that column's type code; any other is skipped.
                     If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, .Item(key))
-                    s += key & "=" & HttpUtility.UrlEncode(.Item(key)) & e1
-                    e1 = "&"
                 Next
             End With
             CarregarSessions()

@@ -33,7 +33,6 @@ Partial Public Class ListPedidos
             ' Orders open newest first; set only on the first load, so a sort chosen later is not
             ' overridden.
             GridView1.Sort("CodPedido", SortDirection.Descending)
-            Dim requestQueryString As New Collections.Specialized.NameValueCollection()
             With Page.Request.QueryString
                 For Each key As String In .AllKeys
                     ' A query-string key that names a column of this table filters by it, typed by

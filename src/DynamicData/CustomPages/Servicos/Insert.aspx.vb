@@ -103,18 +103,15 @@ Partial Public Class ServicoInsert
     End Sub
 
     Private Function ObterParametros() As String
-        Dim Valores As System.Collections.Specialized.NameValueCollection = New NameValueCollection
-
         Dim Parametros As NameValueCollection = Page.Request.QueryString
 
         Dim CaracterI As String = ""
         Dim CaracterC As String = ""
 
         For Each param As String In Parametros.AllKeys
-            Dim NomeParametro As String = param
             ' Values are URL-encoded and the pairs joined. For example, keys a=1 and b=2 give
             ' "a=1&b=2". An empty query gives "", so callers redirect without a "?".
-            CaracterI = CaracterI + CaracterC + NomeParametro + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
+            CaracterI = CaracterI + CaracterC + param + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
             CaracterC = "&"
         Next
 

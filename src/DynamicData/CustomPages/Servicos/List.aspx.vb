@@ -36,20 +36,17 @@ Partial Public Class Servico
         If Not Page.IsPostBack Then
             'Definir ordenação inicial do gridview
             GridView1.Sort("DataAlteracao", SortDirection.Descending)
-            Dim Valores As System.Collections.Specialized.NameValueCollection = New NameValueCollection
-
             Dim Parametros As NameValueCollection = Page.Request.QueryString
 
             Dim CaracterI As String = ""
             Dim CaracterC As String = ""
 
             For Each param As String In Parametros.AllKeys
-                Dim NomeParametro As String = param
                 ' Each query key is looked up as a column to get its type, then added as a where
                 ' parameter with the query value.
                 If param IsNot Nothing AndAlso table.TryGetColumn(param, Nothing) Then GridDataSource.WhereParameters.Add(param, table.GetColumn(param).TypeCode, Parametros.Item(param))
 
-                CaracterI = CaracterI + CaracterC + NomeParametro + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
+                CaracterI = CaracterI + CaracterC + param + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
                 CaracterC = "&"
             Next
 

@@ -87,8 +87,7 @@ Partial Public Class TelefonesUsuarioList
 
             If e.Row.RowIndex > 0 Then
                 'Os valores a partir de 1, recebem delete habilitado
-                Dim LINKdELETE_2 As LinkButton = e.Row.FindControl("DeleteLinkButton")
-                LINKdELETE_2.Visible = True
+                LINKdELETE.Visible = True
 
             Else
                 'Os valores na linha zero, recebem delete desabilitado

@@ -21,11 +21,6 @@ Partial Public Class ListUsuarioEmails
         table = GridDataSource.GetTable()
         Title = table.DisplayName
 
-        'Carregando colunas na URL
-        Dim parametros As String = ""
-        Dim strCharacters As String = ""
-
-
         If (table.IsReadOnly) Then
             GridView1.Columns(0).Visible = False
         End If
@@ -35,8 +30,6 @@ Partial Public Class ListUsuarioEmails
 
             For Each key As String In route_tail.AllKeys
                 If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, route_tail(key))
-                parametros = parametros & strCharacters & key & "=" & HttpUtility.UrlEncode(route_tail(key))
-                strCharacters = "&"
             Next
 
 

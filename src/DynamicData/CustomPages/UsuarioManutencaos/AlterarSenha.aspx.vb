@@ -15,7 +15,6 @@ Public Class AlterarSenha
 
     Private Sub SalvarSenha()
         Dim des As Marlin.Criptografia.Marlin.DESCrypt
-        Dim utilitario As New util
         des = New Marlin.Criptografia.Marlin.DESCrypt
 
         If New BLL.BllUsuarioManutencao().AlterarSenha(System.Web.HttpContext.Current.User.Identity.Name, des.Encrypt(Me.txtSenha.Text, Nothing, Nothing)) Then

@@ -28,7 +28,6 @@ Partial Class ListUsuarioManutencaos
 
         ' Query-string filters are applied only on the first request, not on postbacks.
         If Not Page.IsPostBack Then
-            Dim optionList As New System.Collections.Specialized.NameValueCollection
             Dim qs As System.Collections.Specialized.NameValueCollection
             qs = Page.Request.QueryString
 

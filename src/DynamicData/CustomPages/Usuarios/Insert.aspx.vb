@@ -86,7 +86,6 @@ Partial Class UsuarioInsert
         Dim Url As String = ""
         Dim Amper As String = ""
 
-        Dim optionList As New System.Collections.Specialized.NameValueCollection
         Dim qs As System.Collections.Specialized.NameValueCollection
         qs = Page.Request.QueryString
 
