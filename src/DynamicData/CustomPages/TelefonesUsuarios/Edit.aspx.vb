@@ -23,10 +23,10 @@ Partial Public Class TelefonesUsuarioEdit
     Protected Sub DetailsView1_ItemCommand(ByVal sender As Object, ByVal e As DetailsViewCommandEventArgs)
 
         If e.CommandName = DataControlCommands.CancelCommandName Then
-            Dim Session As String
-            Session = ObterSession()
-            If Session <> "" Then
-                Response.Redirect(table.ListActionPath + "?" + Session)
+            Dim strSession As String
+            strSession = ObterSession()
+            If strSession <> "" Then
+                Response.Redirect(table.ListActionPath + "?" + strSession)
             Else
                 Response.Redirect(table.ListActionPath)
             End If
@@ -86,12 +86,10 @@ Partial Public Class TelefonesUsuarioEdit
         End If
 
         If valor <> 0 Then
-            ' This local shadows the page Session only inside this branch, so the Else branch
-            ' still reaches the real session.
-            Dim Session As String
-            Session = ObterSession()
-            If Session <> "" Then
-                Response.Redirect(table.ListActionPath + "?" + Session)
+            Dim strSession As String
+            strSession = ObterSession()
+            If strSession <> "" Then
+                Response.Redirect(table.ListActionPath + "?" + strSession)
             Else
                 Response.Redirect(table.ListActionPath)
             End If
