@@ -27,8 +27,8 @@ Namespace DynamicDataMono
             Get
                 Dim c As Control = Parent
                 While c IsNot Nothing
-                    Dim dic = TryCast(c, IDataItemContainer)
-                    If dic IsNot Nothing Then Return dic.DataItem
+                    Dim container = TryCast(c, IDataItemContainer)
+                    If container IsNot Nothing Then Return container.DataItem
                     c = c.Parent
                 End While
                 Return Nothing
