@@ -5,13 +5,13 @@ Public Class _Default
         ' VisibleTables holds only registered tables that have scaffolding or custom pages. With
         ' none, no list page can be reached, so the page fails at once with a hint on what to
         ' register.
-        Dim table As IList = System.Web.DynamicData.MetaModel.Default.VisibleTables
-        If table.Count = 0 Then
+        Dim tables As IList = System.Web.DynamicData.MetaModel.Default.VisibleTables
+        If tables.Count = 0 Then
             Throw New InvalidOperationException("There are no accessible tables. Make " & _
                 "sure that at least one data model is registered in Global.asax and scaffolding is " & _
                 "enabled or implement custom pages.")
         End If
-        Menu1.DataSource = table
+        Menu1.DataSource = tables
         Menu1.DataBind()
     End Sub
 

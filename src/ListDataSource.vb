@@ -15,15 +15,15 @@ Public Class ListDataSource
 
     Public Overridable Function GenerateFields(ByVal control As Control) As ICollection Implements IAutoFieldGenerator.GenerateFields
         Dim fields As New List(Of DynamicField)()
-        Dim pk As List(Of String) = New List(Of String)
-        pk.Add("Usuario")
-        pk.Add("DataInclusao")
-        pk.Add("DataAlteracao")
+        Dim retiradas As List(Of String) = New List(Of String)
+        retiradas.Add("Usuario")
+        retiradas.Add("DataInclusao")
+        retiradas.Add("DataAlteracao")
 
         For Each column As MetaColumn In _table.Columns
             If column.Scaffold Then
-                'Retirando pk
-                If pk.Contains(column.Name) Then Continue For
+                'Retirando colunas
+                If retiradas.Contains(column.Name) Then Continue For
                 Dim field As New DynamicField()
                 field.DataField = column.Name
                 fields.Add(field)

@@ -36,16 +36,16 @@ Partial Public Class EnderecoUsuarioList
 
             Dim lsKeys As String() = oNvc.AllKeys
             Dim lsRouteParam As String = ""
-            Dim lsAux As String = ""
+            Dim lsSeparador As String = ""
             For x As Integer = 0 To lsKeys.Length - 1
                 Dim lsColuna As String = lsKeys(x)
                 ' Each query-string key that names a column of this table becomes a typed Where
                 ' filter; any other is skipped. For example, ?CodUsuario=5 shows only rows with
                 ' CodUsuario 5.
                 If lsColuna IsNot Nothing AndAlso table.TryGetColumn(lsColuna, Nothing) Then GridDataSource.WhereParameters.Add(lsColuna, table.GetColumn(lsColuna).TypeCode, oNvc(lsColuna))
-                ' lsAux is empty for the first pair and "&" afterwards, giving a=1&b=2.
-                lsRouteParam &= lsAux & lsColuna & "=" & HttpUtility.UrlEncode(oNvc(lsColuna))
-                lsAux = "&"
+                ' lsSeparador is empty for the first pair and "&" afterwards, giving a=1&b=2.
+                lsRouteParam &= lsSeparador & lsColuna & "=" & HttpUtility.UrlEncode(oNvc(lsColuna))
+                lsSeparador = "&"
             Next
 
             CarregarSessions()

@@ -21,8 +21,8 @@ Partial Public Class ListPedidos
         Title = table.DisplayName
 
         InsertHyperLink.NavigateUrl = table.GetActionPath(PageAction.Insert)
-        Dim s As String = ""
-        Dim e1 As String = ""
+        Dim parametros As String = ""
+        Dim separador As String = ""
 
         ' Hidden on every request, whatever the table's read-only flag.
         GridView1.Columns(0).Visible = False
@@ -38,12 +38,12 @@ Partial Public Class ListPedidos
                     ' A query-string key that names a column of this table filters by it, typed by
                     ' that column's type code; any other is skipped.
                     If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, .Item(key))
-                    s += key & "=" & HttpUtility.UrlEncode(.Item(key)) & e1
-                    e1 = "&"
+                    parametros += key & "=" & HttpUtility.UrlEncode(.Item(key)) & separador
+                    separador = "&"
                 Next
             End With
             CarregarSessions()
-            Me.InsertHyperLink.NavigateUrl &= "?" & s
+            Me.InsertHyperLink.NavigateUrl &= "?" & parametros
             Dim filters As List(Of MetaColumn) = DynamicFilterRepeater1.GetFilters()
             If filters.Count = 0 Then
                 DynamicFilterRepeater1.Visible = False

@@ -105,17 +105,17 @@ Partial Public Class ServicoInsert
     Private Function ObterParametros() As String
         Dim Parametros As NameValueCollection = Page.Request.QueryString
 
-        Dim CaracterI As String = ""
-        Dim CaracterC As String = ""
+        Dim filtro As String = ""
+        Dim separador As String = ""
 
         For Each param As String In Parametros.AllKeys
             ' Values are URL-encoded and the pairs joined. For example, keys a=1 and b=2 give
             ' "a=1&b=2". An empty query gives "", so callers redirect without a "?".
-            CaracterI = CaracterI + CaracterC + param + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
-            CaracterC = "&"
+            filtro = filtro + separador + param + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
+            separador = "&"
         Next
 
-        Return CaracterI
+        Return filtro
     End Function
 
     Protected Overrides Sub Render(ByVal writer As System.Web.UI.HtmlTextWriter)

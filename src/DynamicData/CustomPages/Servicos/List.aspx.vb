@@ -38,16 +38,16 @@ Partial Public Class Servico
             GridView1.Sort("DataAlteracao", SortDirection.Descending)
             Dim Parametros As NameValueCollection = Page.Request.QueryString
 
-            Dim CaracterI As String = ""
-            Dim CaracterC As String = ""
+            Dim filtro As String = ""
+            Dim separador As String = ""
 
             For Each param As String In Parametros.AllKeys
                 ' Each query key is looked up as a column to get its type, then added as a where
                 ' parameter with the query value.
                 If param IsNot Nothing AndAlso table.TryGetColumn(param, Nothing) Then GridDataSource.WhereParameters.Add(param, table.GetColumn(param).TypeCode, Parametros.Item(param))
 
-                CaracterI = CaracterI + CaracterC + param + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
-                CaracterC = "&"
+                filtro = filtro + separador + param + "=" + HttpUtility.UrlEncode(Parametros.Item(param))
+                separador = "&"
             Next
 
 
@@ -55,7 +55,7 @@ Partial Public Class Servico
 
             ' The same query goes to the insert page, so it can return to this filtered list. With
             ' no query, this appends a bare "?".
-            InsertHyperLink.NavigateUrl += "?" + CaracterI
+            InsertHyperLink.NavigateUrl += "?" + filtro
 
             Dim filters As List(Of MetaColumn) = DynamicFilterRepeater1.GetFilters()
 

@@ -82,13 +82,13 @@ Partial Public Class TelefoneUsuarioInsert
     End Sub
 
     Private Function ObterParametros() As String
-        Dim route_tail As System.Collections.Specialized.NameValueCollection = Me.Page.Request.QueryString
+        Dim queryString As System.Collections.Specialized.NameValueCollection = Me.Page.Request.QueryString
         Dim parametros As String = ""
-        Dim s As String = ""
+        Dim separador As String = ""
 
-        For Each key As String In route_tail.AllKeys
-            parametros = parametros & s & key & "=" & HttpUtility.UrlEncode(route_tail(key))
-            s = "&"
+        For Each key As String In queryString.AllKeys
+            parametros = parametros & separador & key & "=" & HttpUtility.UrlEncode(queryString(key))
+            separador = "&"
         Next
 
         Return parametros

@@ -30,7 +30,7 @@ Partial Public Class TelefonesUsuarioList
 
         'Carregando colunas na URL
         Dim parametros As String = ""
-        Dim strCharacters As String = ""
+        Dim separador As String = ""
 
 
         If (table.IsReadOnly) Then
@@ -42,12 +42,12 @@ Partial Public Class TelefonesUsuarioList
 
 
         If Not (Me.Page.IsPostBack) Then
-            Dim route_tail As System.Collections.Specialized.NameValueCollection = Me.Page.Request.QueryString
+            Dim queryString As System.Collections.Specialized.NameValueCollection = Me.Page.Request.QueryString
 
-            For Each key As String In route_tail.AllKeys
-                If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, route_tail(key))
-                parametros = parametros & strCharacters & key & "=" & HttpUtility.UrlEncode(route_tail(key))
-                strCharacters = "&"
+            For Each key As String In queryString.AllKeys
+                If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, queryString(key))
+                parametros = parametros & separador & key & "=" & HttpUtility.UrlEncode(queryString(key))
+                separador = "&"
             Next
             'Carregando variáveis na session
             CarregarSessions()
@@ -83,15 +83,15 @@ Partial Public Class TelefonesUsuarioList
     Private Sub GridView1_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles GridView1.RowDataBound
         If e.Row.RowType = DataControlRowType.DataRow Then
 
-            Dim LINKdELETE As LinkButton = e.Row.FindControl("DeleteLinkButton")
+            Dim deleteLinkButton As LinkButton = e.Row.FindControl("DeleteLinkButton")
 
             If e.Row.RowIndex > 0 Then
                 'Os valores a partir de 1, recebem delete habilitado
-                LINKdELETE.Visible = True
+                deleteLinkButton.Visible = True
 
             Else
                 'Os valores na linha zero, recebem delete desabilitado
-                LINKdELETE.Visible = False
+                deleteLinkButton.Visible = False
             End If
 
         End If

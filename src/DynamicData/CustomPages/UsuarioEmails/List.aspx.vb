@@ -26,10 +26,10 @@ Partial Public Class ListUsuarioEmails
         End If
 
         If Not (Me.Page.IsPostBack) Then
-            Dim route_tail As System.Collections.Specialized.NameValueCollection = Me.Page.Request.QueryString
+            Dim queryString As System.Collections.Specialized.NameValueCollection = Me.Page.Request.QueryString
 
-            For Each key As String In route_tail.AllKeys
-                If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, route_tail(key))
+            For Each key As String In queryString.AllKeys
+                If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, queryString(key))
             Next
 
 

@@ -94,11 +94,11 @@ Partial Class ListUsuarioManutencaos
         If e.Row.RowType = DataControlRowType.DataRow OrElse e.Row.RowType = DataControlRowType.Header Then
             Dim CodUsuarioManutencao As Integer
 
-            Dim gd As VOL.EvimailContext.UsuarioManutencao
+            Dim objUsuario As VOL.EvimailContext.UsuarioManutencao
             Dim PermissoesLink As System.Web.UI.WebControls.HyperLink
             If e.Row.RowType = DataControlRowType.DataRow Then
-                gd = e.Row.DataItem
-                CodUsuarioManutencao = gd.CodUsuarioManutencao
+                objUsuario = e.Row.DataItem
+                CodUsuarioManutencao = objUsuario.CodUsuarioManutencao
                 PermissoesLink = DirectCast(e.Row.FindControl("PermissoesLink"), System.Web.UI.WebControls.HyperLink)
                 ' Example: CodUsuarioManutencao 42 gives
                 ' "/Permissaos/List.aspx?codusuariomanutencao=42".

@@ -21,8 +21,8 @@ Partial Class UsuarioList
         table = GridDataSource.GetTable()
         Title = table.DisplayName
         InsertHyperLink.NavigateUrl = table.GetActionPath(PageAction.Insert)
-        Dim where As String = ""
-        Dim and_ As String = ""
+        Dim filtro As String = ""
+        Dim separador As String = ""
 
         ' Read the flag before it is cleared further down, so the notice appears on one request
         ' only.
@@ -45,12 +45,12 @@ Partial Class UsuarioList
                 ' that column; any other is skipped.
                 If key IsNot Nothing AndAlso table.TryGetColumn(key, Nothing) Then GridDataSource.WhereParameters.Add(key, table.GetColumn(key).TypeCode, parametros(key))
 
-                where &= and_ & key & "=" & HttpUtility.UrlEncode(parametros(key))
-                and_ = "&"
+                filtro &= separador & key & "=" & HttpUtility.UrlEncode(parametros(key))
+                separador = "&"
             Next
             ' For ?Perfil=2&Ativo=1 the link gets "?Perfil=2&Ativo=1". With no query string, only
             ' a bare "?" is added.
-            InsertHyperLink.NavigateUrl += "?" & where
+            InsertHyperLink.NavigateUrl += "?" & filtro
             Dim filters As Generic.List(Of MetaColumn) = DynamicFilterRepeater1.GetFilters()
             If filters.Count = 0 Then
                 Me.DynamicFilterRepeater1.Visible = False
