@@ -2,8 +2,6 @@ Imports BLL
 Imports VOL
 Imports Marlin.Login
 Imports System.Web.Security
-Imports Marlin.Criptografia
-Imports Marlin.Criptografia.Marlin
 Imports RemoveInjections
 Imports System.Configuration
 Imports log4net

@@ -2,7 +2,6 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.DynamicData
 Imports System.Collections.Generic
-Imports System.Collections.Specialized
 
 
 Partial Public Class ParametroList
